@@ -1,0 +1,64 @@
+using supportDLLc;
+using api.registry;
+using System.Reflection;
+using System.IO;
+using System.Threading;
+
+namespace installHelper
+{
+    class AutoSyncInstaller
+    {
+
+
+        static void Main(string[] args)
+        {
+
+            // With no argument, or one that matches no branch below, the program exits without
+            // doing anything.
+            string parameter="";
+            if (args.Length > 0) 
+	        {
+                parameter = args[0];
+	        }
+
+            string currentPath;
+
+            if (parameter == "i")
+            {
+                SendMessages pp = new SendMessages();
+                pp.sendeBrodcast();
+
+            }
+            else if (parameter == "u")
+            {
+
+
+                // CreateSubKey opens the key if it exists and creates it otherwise.
+                RegistryKey CurrentVersion =
+                    Registry.LocalMachine.CreateSubKey(@"Software\Apps\wetter3MK");
+
+                Notify notification = new Notify();
+
+
+                // autoSync.exe is expected in the same directory as this executable, so the folder
+                // is taken from the running assembly's path.
+                currentPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
+                // Add trailing separator for directory
+                currentPath += @"\";
+
+                notification.RunAppAtEvent(currentPath+"autoSync.exe", NotificationEvent.TimeChange);
+                notification.RunAppAtEvent(currentPath + "autoSync.exe", NotificationEvent.TimeChange);
+
+                CurrentVersion.SetValue("ihelper", 0);
+            }
+
+            else if (parameter == "um")
+            {
+                Thread.CurrentThread.Priority = ThreadPriority.Highest;
+                SendMessages pp = new SendMessages();
+                pp.sendeBrodcast();
+            }
+                
+        }
+    }
+}

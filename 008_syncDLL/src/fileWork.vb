@@ -1,0 +1,31 @@
+Imports System.IO
+Imports System.Reflection
+Public Class fileWork
+
+    Private pfad As String
+
+    Public Sub New()
+        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        pfad = pfad & "\"
+    End Sub
+
+    Public Function getAppPfad() As String
+        Return pfad
+    End Function
+
+    Public Function saveFile(ByVal filename As String, ByVal filedaten() As Byte) As Boolean
+        filename = pfad & filename
+        Try
+            Dim datei As New FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
+            Dim bw As New BinaryWriter(CType(datei, Stream))
+            bw.Write(filedaten)
+            bw.Flush()
+            bw.Close()
+            datei.Close()
+        Catch
+            Return False
+        End Try
+        Return True
+    End Function
+
+End Class
