@@ -4,14 +4,14 @@ Imports System.IO
 
 Module Module1
 
-    Private reg As api.registry.RegistryKey
+    Private reg As Microsoft.Win32.RegistryKey
     Private pfad As String							'ExcutePath
 
 
     Sub Main()
 
         Try
-            reg = api.registry.Registry.LocalMachine.CreateSubKey("\Software\Apps\wetter3MK")
+            reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("\Software\Apps\wetter3MK")
         Catch
             Exit Sub
         End Try

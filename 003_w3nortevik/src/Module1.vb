@@ -1,10 +1,10 @@
 Module Module1
-    Dim reg As openregistry.RegistryKey
+    Dim reg As Microsoft.Win32.RegistryKey
     Dim da As Date
 
     Sub Main()
         Try
-            reg = openregistry.Registry.LocalMachine.CreateSubKey("\Software\Apps\wetter2MK")
+            reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("\Software\Apps\wetter2MK")
         Catch
             Exit Sub
         End Try

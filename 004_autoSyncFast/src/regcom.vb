@@ -1,5 +1,5 @@
 Imports System.IO
-Imports api.registry
+Imports Microsoft.Win32
 Imports System.Data
 
 Imports System.Collections

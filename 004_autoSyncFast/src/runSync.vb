@@ -1,5 +1,6 @@
 Imports autoSyncFast.syncStadt
 Imports autoSyncFast.sonne
+Imports autoSyncFast.gdata
 Public Class runSync
     Dim reg As registrieren
     Private regcom As New regcom

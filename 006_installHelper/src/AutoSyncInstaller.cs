@@ -1,5 +1,5 @@
 using supportDLLc;
-using api.registry;
+using Microsoft.Win32;
 using System.Reflection;
 using System.IO;
 using System.Threading;

@@ -3,7 +3,7 @@ Public Class hash
 
 
         '//First we need a MD5CryptoServiceProvider
-        Dim md5 As New OpenNETCF.Security.Cryptography.MD5CryptoServiceProvider
+        Dim md5 As New System.Security.Cryptography.MD5CryptoServiceProvider
 
         '        //Secondly, lets get our strings into Byte Arrays so 
         '        //that  we can use the MD5 object
@@ -28,7 +28,7 @@ Public Class hash
     End Function
 
     Public Function MD5Bin(ByVal wert As String) As String
-        Dim md5 As New OpenNETCF.Security.Cryptography.MD5CryptoServiceProvider
+        Dim md5 As New System.Security.Cryptography.MD5CryptoServiceProvider
         Dim b_wert() As Byte = System.Text.Encoding.Default.GetBytes(wert)
         Dim hash() As Byte = md5.ComputeHash(b_wert)
 
@@ -42,7 +42,7 @@ Public Class hash
     End Function
 
     Public Function SHA1Hex(ByVal wert As String) As String
-        Dim sha As New OpenNETCF.Security.Cryptography.SHA1CryptoServiceProvider
+        Dim sha As New System.Security.Cryptography.SHA1CryptoServiceProvider
         Dim b_wert() As Byte = System.Text.Encoding.Default.GetBytes(wert)
         Dim hash() As Byte = sha.ComputeHash(b_wert)
 
@@ -60,7 +60,7 @@ Public Class hash
     End Function
 
     Public Function SHA1Bin(ByVal wert As String) As String
-        Dim sha As New OpenNETCF.Security.Cryptography.SHA1CryptoServiceProvider
+        Dim sha As New System.Security.Cryptography.SHA1CryptoServiceProvider
         Dim b_wert() As Byte = System.Text.Encoding.Default.GetBytes(wert)
         Dim hash() As Byte = sha.ComputeHash(b_wert)
 

@@ -1,5 +1,5 @@
 Imports System.IO
-Imports api.registry
+Imports Microsoft.Win32
 
 Public Class LosTage
     Dim pfad As String

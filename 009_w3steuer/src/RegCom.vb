@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Reflection
-Imports api.registry
+Imports Microsoft.Win32
 
 ''' <summary>
 ''' All keys of the plug-in live under this HKLM key; it is created if missing when the object is
