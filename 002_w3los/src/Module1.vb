@@ -11,7 +11,7 @@ Module Module1
     Sub Main()
 
         Try
-            reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("\Software\Apps\wetter3MK")
+            reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Apps\wetter3MK")
         Catch
             Exit Sub
         End Try
@@ -23,7 +23,7 @@ Module Module1
             GoTo NoInfo
         End If
 
-        pfad = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        pfad = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         ' File names are appended directly, so the path needs a trailing backslash.
         pfad &= "\"
 

@@ -4,7 +4,7 @@ Module Module1
 
     Sub Main()
         Try
-            reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("\Software\Apps\wetter2MK")
+            reg = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Apps\wetter2MK")
         Catch
             Exit Sub
         End Try
@@ -43,7 +43,7 @@ Module Module1
                         s = reg.GetValue(i.ToString).ToString
                         finfo = New IO.FileInfo(s)
                         d = finfo.LastWriteTime.Ticks
-                        If d0 < d Then d0 = d
+                        If d0 < d AndAlso finfo.Exists Then d0 = d
                     End If
                     If i Mod 7 = 0 Then
                         ' Keys are "w" plus the group number plus the slot. For example, group 2

@@ -42,7 +42,7 @@ namespace installHelper
 
                 // autoSync.exe is expected in the same directory as this executable, so the folder
                 // is taken from the running assembly's path.
-                currentPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
+                currentPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
                 // Add trailing separator for directory
                 currentPath += @"\";
 

@@ -12,7 +12,7 @@ Public Class LosTage
     ''' </summary>
     Public Sub New()
         Try
-            reg = Registry.LocalMachine.CreateSubKey("\Software\Apps\wetter3MK")
+            reg = Registry.LocalMachine.CreateSubKey("Software\Apps\wetter3MK")
         Catch ex As Exception
             Exit Sub
         End Try
