@@ -17,14 +17,11 @@ namespace swindowsC
         private int frameCount;
         private int frameWidth;
         private int frameHeight;
-        private Graphics graphics;
         private Timer fTimer;
         private int currentFrame = 0;
         
         public AnimateCtl()
         {
-            // This Graphics is taken once, in the constructor, and every frame draws through it.
-            graphics = this.CreateGraphics();
             fTimer = new Timer();
             fTimer.Tick += new EventHandler(timer1_Tick);
             
@@ -72,7 +69,9 @@ namespace swindowsC
            
             Rectangle frame = new Rectangle(x, 0, frameWidth, frameHeight);
             
-            graphics.DrawImage(bitmap, 0, 0, frame, GraphicsUnit.Pixel);
+            // Each frame draws through a Graphics of its own, disposed after it.
+            using (Graphics graphics = this.CreateGraphics())
+                graphics.DrawImage(bitmap, 0, 0, frame, GraphicsUnit.Pixel);
         }
         
         public Bitmap Bitmap 

@@ -76,13 +76,14 @@ namespace swindowsC
 		{
 			// The position is fixed in screen pixels, set on load.
 			Location = new Point(2, 60);	    
-			sc       = new ScreenPainter( CreateGraphics() );
 		}
 		
 		private void Form1_Paint(object sender, PaintEventArgs e)
 		{
 			try
 			{
+				// Each paint draws through its own Graphics.
+				sc = new ScreenPainter( e.Graphics );
 				// The first paint also hides the label, starts all three animations and sets the
 				// flag. Later paints only redraw, so the timers are never restarted.
 				if (uWerte.load)

@@ -19,8 +19,8 @@ namespace swindowsC
 			// The result of the read is not checked, so a missing file shows up later as an
 			// exception in the draw methods.
 			wdr.readDaten(uWerte.uwert);			
-			pfad  = Path.GetDirectoryName( Assembly.GetExecutingAssembly().GetName().CodeBase);
-      		pfad += "\\";
+			pfad  = Path.GetDirectoryName( Assembly.GetExecutingAssembly().Location);
+      		pfad += Path.DirectorySeparatorChar;
   		} 
   		
   		public void ZeichneBackground()
@@ -143,9 +143,9 @@ namespace swindowsC
   		private string aniPfad(string fpfad, int nacht)
   		{
   			if (nacht==0)
-  				return "ani\\day\\"+fpfad+".bmp";
+  				return Path.Combine("ani", "day", fpfad+".bmp");
   			else
-  			  	return "ani\\night\\"+fpfad+".bmp";
+  			  	return Path.Combine("ani", "night", fpfad+".bmp");
   		
   		}
   	}

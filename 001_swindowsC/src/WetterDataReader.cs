@@ -15,9 +15,8 @@ namespace swindowsC
 
   		public WetterDataReader() 
   		{ 
-     			// CodeBase is a URI rather than a plain path, and the data file is looked for
-     			// under fdv next to the assembly.
-     			pfad = Path.GetDirectoryName( Assembly.GetExecutingAssembly().GetName().CodeBase);
+     			// The data file is looked for under fdv next to the assembly.
+     			pfad = Path.GetDirectoryName( Assembly.GetExecutingAssembly().Location);
       			pfad+="\\";		
   		}
   		
