@@ -73,15 +73,15 @@ namespace dwindows
         private void Form1_Load(object sender, EventArgs e)
         {
             this.Location = new System.Drawing.Point(2, 40);                     
-            // The painter keeps this Graphics for every later paint, rather than the one passed to
-            // Paint. It also reads the XML while being constructed.
-            sc = new ScreenPainter(this.CreateGraphics());            
         }    
 
         private void Form1_Paint(object sender, PaintEventArgs e)
         {
             try
             {
+                // Each paint draws through its own Graphics; the painter reads the XML while
+                // being constructed.
+                sc = new ScreenPainter(e.Graphics);
                 // Background first, then icons and text drawn over it. ZeichneIcons has no catch
                 // of its own, so any failure there skips the text and shows this label instead.
                 sc.ZeichneBackground();

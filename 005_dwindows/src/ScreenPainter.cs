@@ -23,8 +23,8 @@ namespace dwindows
             // each draw step falls back to its error output.
             this.wdr.readDaten(uWerte.uwert);           
 
-            pfad = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
-            pfad += "\\";
+            pfad = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
+            pfad += Path.DirectorySeparatorChar;
         }
         /// <summary>
         /// zeichnet den Hintergrund
@@ -35,7 +35,7 @@ namespace dwindows
             // A missing or unreadable background is skipped so icons and text still appear.
             try
             {
-                Bitmap b = new Bitmap(pfad + "static\\snowd\\back.png");
+                Bitmap b = new Bitmap(pfad + Path.Combine("static", "snowd", "back.png"));
                 g.DrawImage(b, 0, 0);
                 
             }
@@ -54,7 +54,7 @@ namespace dwindows
         {
             int iBase;
             Bitmap b;
-            string pBase = pfad + "static\\snowd\\";
+            string pBase = pfad + Path.Combine("static", "snowd") + Path.DirectorySeparatorChar;
                         
             // Icons sit at x 120, left of the text column at 150. Their y values match the text
             // rows: snow 46, pistes 80, skating 118, classic 152.

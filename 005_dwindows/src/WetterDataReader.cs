@@ -17,7 +17,7 @@ namespace dwindows
 
         public WetterDataReader()
         {
-            pfad = Path.GetDirectoryName(Assembly.GetExecutingAssembly().GetName().CodeBase);
+            pfad = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
             pfad += "\\";
         }
 
