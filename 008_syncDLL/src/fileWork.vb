@@ -5,7 +5,7 @@ Public Class fileWork
     Private pfad As String
 
     Public Sub New()
-        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         pfad = pfad & "\"
     End Sub
 

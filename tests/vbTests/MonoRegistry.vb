@@ -3,8 +3,8 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' The programs' registry, kept by Mono in a folder of the tests' own (MONO_REGISTRY_PATH, set
-''' once before the first registry access of this process). Tests that use it share one collection,
-''' so they run one after another.
+''' once before the first registry access of this process). Tests that use it share the collection
+''' "suite", so they run one after another.
 ''' </summary>
 Public Module MonoRegistry
     Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "vbTests-registry-" & Guid.NewGuid().ToString("N"))
@@ -40,7 +40,3 @@ Public Module MonoRegistry
         AppDomain.CurrentDomain.ExecuteAssembly(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, exe))
     End Sub
 End Module
-
-<CollectionDefinition("registry", DisableParallelization:=True)>
-Public Class RegistryCollection
-End Class

@@ -1,6 +1,6 @@
 Imports System.IO
 
-<Collection("registry")>
+<Collection("suite")>
 Public Class W3losTests
 
     Private Shared ReadOnly Heute As String = Date.Now.Day & "." & Date.Now.Month & "."

@@ -1,6 +1,6 @@
 Imports System.IO
 
-<Collection("registry")>
+<Collection("suite")>
 Public Class W3nortevikTests
 
     ''' <summary>
