@@ -161,7 +161,7 @@ Public Class helper
     End Function
     Private Shared Function getPFAD() As String
         Dim ret As String = ""
-        ret = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+        ret = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         ret = ret & "\"
         Return ret
     End Function

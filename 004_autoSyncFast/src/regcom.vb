@@ -17,7 +17,7 @@ Public Class regcom
     Public Sub New()
         ' The directory of the running assembly gets a trailing backslash so that "static\..."
         ' icon paths can be appended directly.
-        pfad = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        pfad = Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         pfad = pfad & "\"
     End Sub
 

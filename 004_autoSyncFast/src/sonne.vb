@@ -12,7 +12,7 @@ Public Class sonne
     Private xm As New xmlWork
     Private ds As New DataSet("SunData")
     Private dt As New DataTable
-    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly.GetName.CodeBase)
+    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly.Location)
     Private sdt As Data.DataTable
 
 

@@ -12,7 +12,7 @@ Public Class syncSnow
     Private schneeDatenDS As DataSet
     Private downSchneeRegionDT As DataTable
     Private downSchneeRegionDS As DataSet
-    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().GetName().CodeBase)
+    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly().Location)
     Dim sy As New Sync.Service1
     ''' <summary>
     ''' i and j are shared loop counters. Several methods assign them, so no value survives a

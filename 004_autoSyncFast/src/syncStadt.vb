@@ -17,7 +17,7 @@ Public Class syncStadt
     ''' Every data file name is appended to this directory. The constructor adds the trailing
     ''' backslash.
     ''' </summary>
-    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly.GetName.CodeBase)
+    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly.Location)
     Private sy As New Sync.Service1
     Private i As Int32 = j = 0
     Private j As Int32

@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports System.Reflection
 Public Class xmlWork
     Private xmlr As Xml.XmlTextReader
-    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly.GetName.CodeBase)
+    Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly.Location)
     Public Sub New()
         pfad += "\"
     End Sub
