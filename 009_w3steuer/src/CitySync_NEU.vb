@@ -34,7 +34,7 @@ Public Class syncStadt
 
     Sub New()
         pfad = Path.GetDirectoryName( _
-                      System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+                      System.Reflection.Assembly.GetExecutingAssembly().Location)
         ' pfad ends with "\" so file names can be appended directly.
         pfad = pfad & "\"
         sy = New Sync.Service1
@@ -687,7 +687,7 @@ Public Class xmlWork
 
     Sub New()
         pfad = Path.GetDirectoryName( _
-                     System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+                     System.Reflection.Assembly.GetExecutingAssembly().Location)
         pfad = pfad & "\"
     End Sub
     Private Function testFile(ByVal file As String) As Boolean

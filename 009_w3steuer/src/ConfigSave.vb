@@ -5,7 +5,7 @@ Public Class ConfigSave
     Dim pfad As String
 
     Sub New()
-        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         pfad += "\"
     End Sub
     Public Function writeUserData(ByVal user As String, ByVal password As String) As Boolean
@@ -91,6 +91,29 @@ Public Class ConfigSave
             MsgBox("Fehler bei XML to Stadt")
         End Try
     End Sub
+    ''' <summary>
+    ''' The chosen resorts of all countries, which autoSync reads back with readFromSchneeXML.
+    ''' </summary>
+    Public Sub writeToSchneeXML(ByVal liste As ArrayList)
+        Dim position As String
+        Try
+            xmls = New System.Xml.XmlTextWriter(pfad + "snow.xml", Nothing)
+            xmls.WriteStartDocument()
+            xmls.WriteStartElement("CONFIG")
+            For Each position In liste
+                xmls.WriteStartElement("Schnee")
+                xmls.WriteElementString("anzeigen", position)
+                xmls.WriteEndElement()
+            Next
+            xmls.WriteEndElement()
+            xmls.WriteEndDocument()
+            xmls.Flush()
+            xmls.Close()
+        Catch
+            MsgBox("Fehler bei XML to Schnee")
+        End Try
+    End Sub
+
     Public Function readFromStadtXML() As ArrayList
         Dim teile As New ArrayList
         Dim nodenum As System.Xml.XmlNodeType

@@ -17,7 +17,7 @@ Public Class LosTage
             Exit Sub
         End Try
 
-        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         pfad &= "\"
     End Sub
 

@@ -8,7 +8,7 @@ Imports Microsoft.Win32
 ''' </summary>
 Public Class regcom
     Dim reg As RegistryKey = Registry.LocalMachine.CreateSubKey("Software\Apps\wetter3MK")
-    Dim pfad As String = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly.GetName.CodeBase)
+    Dim pfad As String = System.IO.Path.GetDirectoryName(Assembly.GetExecutingAssembly.Location)
 
     Public Sub New()
         ' pfad ends in a backslash because icon file names are appended to it directly.

@@ -20,15 +20,15 @@ Public Class ScreenPainter
         wdr = New WetterDataReader(udt)
         ' Image file names are added to this directory, so the static\snowd folder must sit next
         ' to the running assembly.
-        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
-        pfad = pfad & "\"
+        pfad = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
+        pfad = pfad & Path.DirectorySeparatorChar
     End Sub
 
     Public Sub ZeichneBackground()
         ' A missing or unreadable background is skipped and the icons and text are still drawn.
         Try
             Dim backg As Bitmap
-            backg = New Bitmap(pfad & "static\snowd\back.png")
+            backg = New Bitmap(pfad & Path.Combine("static", "snowd", "back.png"))
             g.DrawImage(backg, 0, 0)
         Catch
         End Try
@@ -39,7 +39,7 @@ Public Class ScreenPainter
     ''' that ZeichneInfos would draw afterwards is then not drawn either.
     ''' </summary>
     Public Sub ZeichneIcons()
-        Dim pathIcons As String = pfad & "static\snowd\"
+        Dim pathIcons As String = pfad & Path.Combine("static", "snowd") & Path.DirectorySeparatorChar
         Dim start As Integer = 120
         Dim iconBild As Bitmap
 

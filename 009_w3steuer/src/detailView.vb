@@ -15,10 +15,7 @@ Public Class detailView
     End Sub
 
     Private Sub detailView_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Paint draws through this painter, so it has to exist before the first Paint; Load runs
-        ' before the form is first shown.
         Me.Location = New Point(2, 40)
-        sc = New ScreenPainter(Me.CreateGraphics, gData.detailAnzeige)
     End Sub
 
     Private Sub detailView_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseDown
@@ -27,6 +24,8 @@ Public Class detailView
     End Sub
 
     Private Sub detailView_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
+        ' Each paint draws through its own Graphics.
+        sc = New ScreenPainter(e.Graphics, gData.detailAnzeige)
         sc.ZeichneBackground()
         sc.ZeichneIcons()
         sc.ZeichneInfos()

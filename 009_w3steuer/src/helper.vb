@@ -138,7 +138,7 @@ Public Class helper
 
     Private Shared Function getPFAD() As String
         ' The trailing backslash lets callers append a file name directly.
-        Dim s As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
+        Dim s As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
         s = s & "\"
         Return s
     End Function

@@ -26,7 +26,7 @@ Public Class syncSnow
 
     Sub New()
         pfad = System.IO.Path.GetDirectoryName( _
-                    System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+                    System.Reflection.Assembly.GetExecutingAssembly().Location)
         ' The trailing backslash lets file names be appended directly.
         pfad = pfad & "\"
         sy = New Sync.Service1

@@ -19,13 +19,14 @@ Public Class StandIn
         For versuch As Integer = 1 To 100
             Try
                 Using c As New TcpClient("127.0.0.1", 80)
+                    If prozess.HasExited Then Exit For
                     Return
                 End Using
             Catch ex As SocketException
                 Threading.Thread.Sleep(100)
             End Try
         Next
-        Throw New InvalidOperationException("the service stand-in does not answer")
+        Throw New InvalidOperationException("the service stand-in does not answer, or port 80 is taken")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -3,12 +3,12 @@ Imports System.IO
 <Collection("suite")>
 Public Class W3losTests
 
-    Private Shared ReadOnly Heute As String = Date.Now.Day & "." & Date.Now.Month & "."
+    Friend Shared ReadOnly Heute As String = Date.Now.Day & "." & Date.Now.Month & "."
 
     ''' <summary>
     ''' ltage.xml beside w3los.exe, in the layout that the reader walks, with one entry.
     ''' </summary>
-    Private Shared Sub WriteLtage(ByVal datum As String)
+    Friend Shared Sub WriteLtage(ByVal datum As String)
         File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ltage.xml"),
             "<?xml version=""1.0"" encoding=""utf-8""?>" & vbLf & "<ltage>" & vbLf & "  <tag>" & vbLf &
             "    <datum>" & datum & "</datum>" & vbLf &
