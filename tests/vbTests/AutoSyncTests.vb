@@ -1,0 +1,139 @@
+Imports System.IO
+
+''' <summary>
+''' autoSync's goAllSync, run in the tests' own process behind the licence check, on the files and
+''' keys that w3steuer's window leaves.
+''' </summary>
+<Collection("suite")>
+Public Class AutoSyncTests
+
+    Private Shared ReadOnly Bin As String = AppDomain.CurrentDomain.BaseDirectory
+    Private Shared ReadOnly Log As String = Path.Combine(StandIn.Ordner, "log.txt")
+    Private ReadOnly dienst As StandIn
+
+    Public Sub New(ByVal dienst As StandIn)
+        Me.dienst = dienst
+    End Sub
+
+    ''' <summary>
+    ''' A registered user, Berlin and Hamburg, and one resort each in DE and AT, as w3steuer's window
+    ''' leaves them; then the detail files and the plug-in's key are emptied but for the settings,
+    ''' so that what follows is autoSync's own work.
+    ''' </summary>
+    Private Sub WieW3steuerSieHinterlaesst(ByVal ParamArray einstellungen() As Object)
+        Dim f = Oeffnen(dienst)
+        Call New w3_steuer.ConfigSave().writeUserData("tester", "geheim")
+        WetterHolen(f, "Berlin", "Hamburg")
+        SchneeHolen(f, 0, 1)
+        f.Close()
+        For Each datei As String In Directory.GetFiles(Path.Combine(Bin, "fdv")).Concat(Directory.GetFiles(Path.Combine(Bin, "fdv1")))
+            File.Delete(datei)
+        Next
+        FreshKey("wetter3MK", einstellungen)
+    End Sub
+
+    Private Shared Function LogZeilen() As Integer
+        Return If(File.Exists(Log), File.ReadAllLines(Log).Length, 0)
+    End Function
+
+    Private Shared Function Sync() As List(Of String)
+        Return MitDialogen(Sub() Call New autoSyncFast.runSync().goAllSync())
+    End Function
+
+    <Fact>
+    Public Sub TheSyncWritesForecastsSunTimesSnowAndTheRegistryOnceADay()
+        WieW3steuerSieHinterlaesst("autosync", 2, "isRun", 0)
+        Dim start As Date = Date.Now.AddSeconds(-1)
+        Assert.Empty(Sync())
+
+        Assert.True(File.GetLastWriteTime(Path.Combine(Bin, "ddcitys.xml")) >= start)
+        Dim sonne As New DataSet
+        sonne.ReadXml(Path.Combine(Bin, "sonnendaten.xml"))
+        Assert.True(File.GetLastWriteTime(Path.Combine(Bin, "sonnendaten.xml")) >= start)
+        Assert.Equal(5, sonne.Tables("Berlin").Rows.Count)
+        Assert.Equal(5, sonne.Tables("Hamburg").Rows.Count)
+        For Each nr As Integer In {10, 11, 12, 13, 14, 20, 21, 22, 23, 24}
+            Assert.True(File.Exists(Path.Combine(Bin, "fdv", nr & ".xml")), nr.ToString)
+        Next
+        Assert.True(File.Exists(Path.Combine(Bin, "fdv1", "1.xml")))
+        Assert.True(File.Exists(Path.Combine(Bin, "fdv1", "2.xml")))
+
+        Assert.Equal("Wetter in Berlin", Wert("wetter3MK", "s1"))
+        Assert.Equal("Wetter in Hamburg", Wert("wetter3MK", "s2"))
+        For Each key As String In {"w11", "w12", "w13", "w14", "w15", "heute1", "vwert1", "vwert2", "sw1", "sw2", "sp1", "sp5", "sp6", "sp10"}
+            Assert.NotEmpty(CStr(Wert("wetter3MK", key)))
+        Next
+        Assert.Equal("Zugspitze", Wert("wetter3MK", "ss1"))
+        Assert.Equal("Kitzbühel", Wert("wetter3MK", "ss2"))
+
+        ' The second city's slot: icon keys 8 to 14 and heute2, from Hamburg's forecast.
+        Dim hamburg As DataTable = autoSyncFast.syncStadt.cityDatenDS.Tables("Hamburg")
+        Dim tag0 As DataRow = hamburg.Rows(0)
+        Assert.EndsWith("static\day\" & tag0("WetterVormittag_neu").ToString & ".bmp", CStr(Wert("wetter3MK", "8")))
+        Assert.EndsWith("static\night\" & tag0("WetterNacht_neu").ToString & ".bmp", CStr(Wert("wetter3MK", "10")))
+        Assert.EndsWith("static\day\" & hamburg.Rows(4)("WetterNachmittag_neu").ToString & ".bmp", CStr(Wert("wetter3MK", "14")))
+        Assert.Equal(tag0("Temperatur_Max").ToString & "/" & tag0("Temperatur_Min").ToString & " | " & tag0("Regen").ToString & "% | ",
+                     CStr(Wert("wetter3MK", "heute2")).Substring(0, CStr(Wert("wetter3MK", "heute2")).LastIndexOf(" ") + 1))
+
+        Assert.Contains("AutoSync Typ 2", File.ReadAllLines(Log).Last())
+        Assert.Equal(Date.Now.Day, Wert("wetter3MK", "autosyncAnzahl"))
+        Assert.Equal(1, Wert("wetter3MK", "autosyncAnzahl1"))
+        Assert.Equal(0, Wert("wetter3MK", "isSyncRun"))
+        Assert.Equal(1, Wert("wetter3MK", "newdata"))
+
+        ' Setting 2: a second run on the same day changes nothing.
+        File.Delete(Path.Combine(Bin, "fdv", "10.xml"))
+        Dim zeilen As Integer = LogZeilen()
+        Assert.Empty(Sync())
+        Assert.False(File.Exists(Path.Combine(Bin, "fdv", "10.xml")))
+        Assert.Equal(zeilen, LogZeilen())
+        Assert.Equal(1, Wert("wetter3MK", "autosyncAnzahl1"))
+    End Sub
+
+    ''' <summary>
+    ''' Setting 0, setting 1 within 15 minutes of the last run, setting 3 after its two runs today, a
+    ''' running w3steuer and an unregistered user each stop the sync before it writes anything.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSettingARunningW3steuerAndAnUnregisteredUserStopTheSync()
+        Dim jetzt As Date = Date.Now
+        Dim faelle()() As Object = {
+            New Object() {"autosync", 0, "isRun", 0},
+            New Object() {"autosync", 1, "isRun", 0, "autosyncTime", jetzt.DayOfYear & ":" & jetzt.Hour & ":" & jetzt.Minute},
+            New Object() {"autosync", 3, "isRun", 0, "autosyncAnzahl", jetzt.Day, "autosyncAnzahl1", 2},
+            New Object() {"autosync", 2, "isRun", 1}}
+        WieW3steuerSieHinterlaesst(faelle(0))
+        Dim zeilen As Integer = LogZeilen()
+        For Each fall As Object() In faelle
+            FreshKey("wetter3MK", fall)
+            Assert.Empty(Sync())
+            Assert.False(File.Exists(Path.Combine(Bin, "fdv", "10.xml")))
+            Assert.Equal(0, Wert("wetter3MK", "isSyncRun"))
+        Next
+
+        File.Delete(Path.Combine(Bin, "userdat.xml"))
+        FreshKey("wetter3MK", "autosync", 2, "isRun", 0)
+        Assert.Empty(Sync())
+        Assert.False(File.Exists(Path.Combine(Bin, "fdv", "10.xml")))
+        Assert.Equal(zeilen, LogZeilen())
+    End Sub
+
+    <Fact>
+    Public Sub ACityUnknownToTheServiceStopsTheSyncWithoutWriting()
+        WieW3steuerSieHinterlaesst("autosync", 2, "isRun", 0)
+        Dim staedte As New DataSet
+        staedte.ReadXmlSchema(Path.Combine(Bin, "dcitys.xs"))
+        staedte.ReadXml(Path.Combine(Bin, "dcitys.xml"))
+        staedte.Tables(0).Rows.Add("Atlantis", "99")
+        staedte.WriteXml(Path.Combine(Bin, "dcitys.xml"))
+        Dim vorher As Date = File.GetLastWriteTime(Path.Combine(Bin, "ddcitys.xml"))
+
+        Assert.Equal(2, Sync().Count)
+        Assert.Equal(vorher, File.GetLastWriteTime(Path.Combine(Bin, "ddcitys.xml")))
+        Assert.False(File.Exists(Path.Combine(Bin, "fdv", "10.xml")))
+        Assert.Null(Wert("wetter3MK", "s1"))
+        Assert.Null(Wert("wetter3MK", "autosyncAnzahl"))
+        Assert.Equal(0, Wert("wetter3MK", "isSyncRun"))
+    End Sub
+
+End Class
