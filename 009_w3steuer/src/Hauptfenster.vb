@@ -1,6 +1,3 @@
-Imports System.Drawing
-Imports syncDLL
-
 ''' <summary>
 ''' The control program's main window: it creates the program's classes and starts their jobs.
 ''' Every action that needs the service first asks for the key, as autoSync does.
