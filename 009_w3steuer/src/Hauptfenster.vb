@@ -77,6 +77,13 @@ Public Class Hauptfenster
         If Not staedte.getCityDaten(lblStatus) Then Exit Sub
         hilfe.makeCleanIconCache(staedte.getPfad & "static")
         staedte.getCityIcons(lblStatus)
+        staedteWeitergeben()
+    End Sub
+
+    ''' <summary>
+    ''' The synced cities go to the plug-in's slots, stadt.xml and the detail files.
+    ''' </summary>
+    Private Sub staedteWeitergeben()
         Dim namen As ArrayList = staedte.readSyncStadt
         Dim sonnenzeiten As New sonne
         sonnenzeiten.berechneSonneMulti(namen)
@@ -92,7 +99,7 @@ Public Class Hauptfenster
             namen.Add(helper.getOnlyString(eintrag.ToString))
         Next
         staedte.delOfflineCities(namen)
-        zeigeStaedte()
+        staedteWeitergeben()
     End Sub
 
     Private Sub zeigeStaedte()
@@ -123,7 +130,13 @@ Public Class Hauptfenster
         Next
         schnee.saveSchneeRegionSync(namen)
         schnee.getSchneeDaten(lblStatus)
-        ' The chosen resorts of all countries go to the detail files and to snow.xml for autoSync.
+        skigebieteWeitergeben()
+    End Sub
+
+    ''' <summary>
+    ''' The chosen resorts of all countries go to the detail files and to snow.xml for autoSync.
+    ''' </summary>
+    Private Sub skigebieteWeitergeben()
         Dim alle As New ArrayList
         For Each land As String In gData.skiland
             alle.AddRange(schnee.readSchneeRegionSync(land))
@@ -136,7 +149,7 @@ Public Class Hauptfenster
     Private Sub btnSchneeEntfernen_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSchneeEntfernen.Click
         Dim namen As New ArrayList(lstSkigebiete.SelectedItems)
         schnee.delOfflineSchneeRegion(namen)
-        zeigeSkigebiete()
+        skigebieteWeitergeben()
     End Sub
 
     Private Sub zeigeSkigebiete()

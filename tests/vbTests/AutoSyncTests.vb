@@ -18,13 +18,14 @@ Public Class AutoSyncTests
     ''' <summary>
     ''' A registered user, Berlin and Hamburg, and one resort each in DE and AT, as w3steuer's window
     ''' leaves them; then the detail files and the plug-in's key are emptied but for the settings,
-    ''' so that what follows is autoSync's own work.
+    ''' so that what follows is autoSync's own work. danach runs in the window before it closes.
     ''' </summary>
-    Private Sub WieW3steuerSieHinterlaesst(ByVal ParamArray einstellungen() As Object)
+    Private Sub WieW3steuerSieHinterlaesst(ByVal danach As Action(Of Form), ByVal ParamArray einstellungen() As Object)
         Dim f = Oeffnen(dienst)
         Call New w3_steuer.ConfigSave().writeUserData("tester", "geheim")
         WetterHolen(f, "Berlin", "Hamburg")
         SchneeHolen(f, 0, 1)
+        If danach IsNot Nothing Then danach(f)
         f.Close()
         For Each datei As String In Directory.GetFiles(Path.Combine(Bin, "fdv")).Concat(Directory.GetFiles(Path.Combine(Bin, "fdv1")))
             File.Delete(datei)
@@ -42,7 +43,7 @@ Public Class AutoSyncTests
 
     <Fact>
     Public Sub TheSyncWritesForecastsSunTimesSnowAndTheRegistryOnceADay()
-        WieW3steuerSieHinterlaesst("autosync", 2, "isRun", 0)
+        WieW3steuerSieHinterlaesst(Nothing, "autosync", 2, "isRun", 0)
         Dim start As Date = Date.Now.AddSeconds(-1)
         Assert.Empty(Sync())
 
@@ -91,6 +92,26 @@ Public Class AutoSyncTests
     End Sub
 
     ''' <summary>
+    ''' Hamburg and the AT resort, removed in the window, are left out: the sync runs as before.
+    ''' </summary>
+    <Fact>
+    Public Sub ACityAndAResortRemovedInW3steuerAreLeftOutOfTheSync()
+        WieW3steuerSieHinterlaesst(Sub(f)
+                                       Teil(Of ListBox)(f, "lstSkigebiete").SetSelected(0, True)
+                                       Klick(f, "btnSchneeEntfernen")
+                                       Teil(Of ListBox)(f, "lstStaedte").SetSelected(1, True)
+                                       Klick(f, "btnStadtEntfernen")
+                                   End Sub, "autosync", 2, "isRun", 0)
+        Dim zeilen As Integer = LogZeilen()
+        Assert.Empty(Sync())
+        Assert.Equal(zeilen + 1, LogZeilen())
+        Assert.Contains("AutoSync Typ 2", File.ReadAllLines(Log).Last())
+        Assert.Equal("Wetter in Berlin", Wert("wetter3MK", "s1"))
+        Assert.Equal("Zugspitze", Wert("wetter3MK", "ss1"))
+        Assert.True(File.Exists(Path.Combine(Bin, "fdv", "10.xml")))
+    End Sub
+
+    ''' <summary>
     ''' Setting 0, setting 1 within 15 minutes of the last run, setting 3 after its two runs today, a
     ''' running w3steuer and an unregistered user each stop the sync before it writes anything.
     ''' </summary>
@@ -102,7 +123,7 @@ Public Class AutoSyncTests
             New Object() {"autosync", 1, "isRun", 0, "autosyncTime", jetzt.DayOfYear & ":" & jetzt.Hour & ":" & jetzt.Minute},
             New Object() {"autosync", 3, "isRun", 0, "autosyncAnzahl", jetzt.Day, "autosyncAnzahl1", 2},
             New Object() {"autosync", 2, "isRun", 1}}
-        WieW3steuerSieHinterlaesst(faelle(0))
+        WieW3steuerSieHinterlaesst(Nothing, faelle(0))
         Dim zeilen As Integer = LogZeilen()
         For Each fall As Object() In faelle
             FreshKey("wetter3MK", fall)
@@ -120,7 +141,7 @@ Public Class AutoSyncTests
 
     <Fact>
     Public Sub ACityUnknownToTheServiceStopsTheSyncWithoutWriting()
-        WieW3steuerSieHinterlaesst("autosync", 2, "isRun", 0)
+        WieW3steuerSieHinterlaesst(Nothing, "autosync", 2, "isRun", 0)
         Dim staedte As New DataSet
         staedte.ReadXmlSchema(Path.Combine(Bin, "dcitys.xs"))
         staedte.ReadXml(Path.Combine(Bin, "dcitys.xml"))

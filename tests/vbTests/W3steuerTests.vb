@@ -53,10 +53,18 @@ Public Class W3steuerTests
         Assert.Equal(2, synchron.Items.Count)
         Assert.StartsWith("Hamburg - ", synchron.Items(1).ToString)
 
-        synchron.SetSelected(1, True)
+        ' Removing Berlin moves Hamburg up to the first slot, its details included.
+        synchron.SetSelected(0, True)
         Assert.Empty(Klick(f, "btnStadtEntfernen"))
-        Assert.Equal({"Berlin"}, New w3_steuer.syncStadt().readSyncStadt().Cast(Of String))
+        Assert.Equal({"Hamburg"}, New w3_steuer.syncStadt().readSyncStadt().Cast(Of String))
         Assert.Single(synchron.Items)
+        Assert.Equal("Wetter in Hamburg", Wert("wetter3MK", "s1"))
+        Assert.Equal("", Wert("wetter3MK", "s2"))
+        Assert.Equal(1, Wert("wetter3MK", "show"))
+        Assert.Equal({"Hamburg"}, New autoSyncFast.ConfigSave().readFromStadtXML().Cast(Of String))
+        Dim details As New DataSet
+        details.ReadXml(Path.Combine(Bin, "fdv", "10.xml"))
+        Assert.Equal("Hamburg", details.Tables(0).TableName)
         f.Close()
     End Sub
 
@@ -89,6 +97,7 @@ Public Class W3steuerTests
         gebiete.SetSelected(0, True)
         Assert.Empty(Klick(f, "btnSchneeEntfernen"))
         Assert.Empty(gebiete.Items)
+        Assert.Equal({"Zugspitze (Wetterstein)"}, New autoSyncFast.ConfigSave().readFromSchneeXML().Cast(Of String))
         f.Close()
     End Sub
 
