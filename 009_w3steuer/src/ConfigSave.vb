@@ -73,35 +73,22 @@ Public Class ConfigSave
         End Try
     End Sub
     Public Sub writeToStadtXML(ByVal liste As ArrayList)
-        Dim position As String
-        Try
-            xmls = New System.Xml.XmlTextWriter(pfad + "stadt.xml", Nothing)
-            xmls.WriteStartDocument()
-            xmls.WriteStartElement("CONFIG")
-            For Each position In liste
-                xmls.WriteStartElement("Stadt")
-                xmls.WriteElementString("anzeigen", position)
-                xmls.WriteEndElement()
-            Next
-            xmls.WriteEndElement()
-            xmls.WriteEndDocument()
-            xmls.Flush()
-            xmls.Close()
-        Catch
-            MsgBox("Fehler bei XML to Stadt")
-        End Try
+        writeToXML("stadt.xml", "Stadt", liste)
     End Sub
     ''' <summary>
     ''' The chosen resorts of all countries, which autoSync reads back with readFromSchneeXML.
     ''' </summary>
     Public Sub writeToSchneeXML(ByVal liste As ArrayList)
+        writeToXML("snow.xml", "Schnee", liste)
+    End Sub
+    Private Sub writeToXML(ByVal datei As String, ByVal element As String, ByVal liste As ArrayList)
         Dim position As String
         Try
-            xmls = New System.Xml.XmlTextWriter(pfad + "snow.xml", Nothing)
+            xmls = New System.Xml.XmlTextWriter(pfad + datei, Nothing)
             xmls.WriteStartDocument()
             xmls.WriteStartElement("CONFIG")
             For Each position In liste
-                xmls.WriteStartElement("Schnee")
+                xmls.WriteStartElement(element)
                 xmls.WriteElementString("anzeigen", position)
                 xmls.WriteEndElement()
             Next
@@ -110,7 +97,7 @@ Public Class ConfigSave
             xmls.Flush()
             xmls.Close()
         Catch
-            MsgBox("Fehler bei XML to Schnee")
+            MsgBox("Fehler bei XML to " & element)
         End Try
     End Sub
 
