@@ -9,7 +9,7 @@ Module Module1
             Exit Sub
         End Try
         Dim t As String
-        t = reg.GetValue("show").ToString
+        t = reg.GetValue("show", "0").ToString
         If t <> "0" Then
             readFiles()
         End If
@@ -37,9 +37,10 @@ Module Module1
             ' reads keys "3" and "6" and is written at 7. Group 3 reads "15", "18" and "21", and
             ' 21 is read before that group is written.
             For i = 1 To t
-                ' A failing step is skipped and the loop carries on with the next one.
+                ' A key without a path is passed over, and a failing step is skipped; the loop
+                ' carries on with the next one.
                 Try
-                    If i Mod 3 = 0 Then
+                    If i Mod 3 = 0 AndAlso reg.GetValue(i.ToString) IsNot Nothing Then
                         s = reg.GetValue(i.ToString).ToString
                         finfo = New IO.FileInfo(s)
                         d = finfo.LastWriteTime.Ticks

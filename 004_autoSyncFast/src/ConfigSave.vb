@@ -70,6 +70,7 @@ Public Class ConfigSave
                 xmlr.Close()
             End If
         Catch ex As Exception
+            If xmlr IsNot Nothing Then xmlr.Close()
         End Try
         Return al
     End Function
@@ -91,6 +92,7 @@ Public Class ConfigSave
                 xmlr.Close()
             End If
         Catch ex As Exception
+            If xmlr IsNot Nothing Then xmlr.Close()
             MsgBox("Fehler beim Lesen von SchneeXML")
 
         End Try
@@ -118,6 +120,7 @@ Public Class ConfigSave
                 xmlr.Close()
             End If
         Catch
+            If xmlr IsNot Nothing Then xmlr.Close()
         End Try
         Return al
     End Function

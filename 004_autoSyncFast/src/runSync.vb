@@ -205,7 +205,7 @@ Public Class runSync
                     stadtlist.Clear()
                     stadtlist = sn.readSchneeRegionSync(gdata.skiland(gdata.skilandIndex))
                     sn.saveSchneeRegionSync(stadtlist)
-                    erfolg = sn.getSchneeDaten
+                    If Not sn.getSchneeDaten Then erfolg = False
                 Next
                 stadtlist.Clear()
                 ' Reads the list again so the registry and the detail view get the data written by
@@ -215,9 +215,9 @@ Public Class runSync
                 sn.FastDetailViewWriter(stadtlist)
             End If
             ' setLog swallows its own errors, so a failed log entry does not block the success
-            ' status.
+            ' status. A failed snow download counts no success, so settings 2 and 3 try again.
             setLog()
-            setNormalStatus(1)
+            setNormalStatus(If(erfolg, 1, 0))
         Catch ex As Exception
             setNormalStatus()
         End Try

@@ -51,12 +51,13 @@ Public Class sonne
                     Exit For
                 End If
             Next
-            ' The comma form is parsed first. The dot form is tried only if that throws.
+            ' The comma form is parsed first, as a decimal mark only, never as a thousands
+            ' separator. The dot form is tried only if that throws.
             dX = dX.Replace(".", ",")
             dY = dY.Replace(".", ",")
             Try
-                ddX = Double.Parse(dX)
-                ddY = Double.Parse(dY)
+                ddX = Double.Parse(dX, Globalization.NumberStyles.Float)
+                ddY = Double.Parse(dY, Globalization.NumberStyles.Float)
             Catch ex As Exception
                 dX = dX.Replace(",", ".")
                 dY = dY.Replace(",", ".")

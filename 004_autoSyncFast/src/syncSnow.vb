@@ -127,7 +127,8 @@ Public Class syncSnow
         Dim result As Boolean = True
         Dim ds As New DataSet
         Dim dt As New DataTable
-        ' The files are read only once per instance, and later calls reuse what is in memory.
+        ' The files are read only once per instance, and later calls reuse what is in memory. A
+        ' failed read keeps nothing, so the next call reads them again.
         If allSnowRegionDS Is Nothing Then
             allSnowRegionDS = New DataSet
             Try
@@ -160,10 +161,12 @@ Public Class syncSnow
                 allSnowRegionDS.Tables.Add(dt)
                 Return True
             Catch ex As Exception
+                allSnowRegionDS = Nothing
                 MsgBox("SchneeRegionen konnten nicht geladen werden", MsgBoxStyle.Critical)
                 Return False
             End Try
         End If
+        Return result
     End Function
     Public Function getSchneeDaten() As Boolean
         Dim schneeDaten As New DataSet
@@ -389,9 +392,9 @@ Public Class syncSnow
             dsd.ReadXmlSchema(pfad & gdata.skiland(gdata.skilandIndex) & "snowdaten.xsd")
             dsd.ReadXml(pfad & gdata.skiland(gdata.skilandIndex) & "snowdaten.xml")
             For i = 0 To aLSki.Count - 1
-                ' Every name must exist as a table. The first missing one throws, and the file
-                ' is left unwritten.
-                dsd.Tables.Remove(aLSki(i).ToString)
+                ' A name without a table, such as a resort whose download failed, has nothing to
+                ' remove.
+                If dsd.Tables.Contains(aLSki(i).ToString) Then dsd.Tables.Remove(aLSki(i).ToString)
             Next
             dsd.AcceptChanges()
             dsd.WriteXml(pfad & gdata.skiland(gdata.skilandIndex) & "snowdaten.xml")

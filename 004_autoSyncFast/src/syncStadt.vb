@@ -62,9 +62,9 @@ Public Class syncStadt
             Catch ex As Exception
                 Return False
             End Try
-            ' The table takes the city's name so FastDetailViewWriter can look it up by name.
-            ds.Tables(0).TableName = downCityDT.Rows(i)("name").ToString
             If ds.DataSetName = "ok" Then
+                ' The table takes the city's name so FastDetailViewWriter can look it up by name.
+                ds.Tables(0).TableName = downCityDT.Rows(i)("name").ToString
                 Dim dt As Data.DataTable
                 dt = ds.Tables(0)
                 ' A DataTable can belong to only one DataSet, so it must leave ds before
@@ -94,7 +94,7 @@ Public Class syncStadt
     ''' <summary>
     ''' Needs cityDatenDS from getCityDaten. Morning and night icons are fetched for the first row
     ''' only, afternoon icons for every row. Files already on disk are skipped. The first failed
-    ''' download returns False and keeps the files saved so far.
+    ''' download or save returns False and keeps the files saved so far.
     ''' </summary>
     Public Function getCityIcons() As Boolean
         For i = 0 To cityDatenDS.Tables.Count - 1
@@ -112,7 +112,7 @@ Public Class syncStadt
                             Return False
                         End Try
                         filename = pfad + filename
-                        saveFile(filename, filedaten)
+                        If Not saveFile(filename, filedaten) Then Return False
                     End If
                 End If
                 filename = cityDatenDS.Tables(i).Rows(j)("icon_nachmittag")
@@ -127,7 +127,7 @@ Public Class syncStadt
                         Return False
                     End Try
                     filename = pfad + filename
-                    saveFile(filename, filedaten)
+                    If Not saveFile(filename, filedaten) Then Return False
                 End If
                 If j = 0 Then
 
@@ -142,7 +142,7 @@ Public Class syncStadt
                             Return False
                         End Try
                         filename = pfad + filename
-                        saveFile(filename, filedaten)
+                        If Not saveFile(filename, filedaten) Then Return False
                     End If
                 End If
 
@@ -169,9 +169,10 @@ Public Class syncStadt
     ''' returns False.
     ''' </summary>
     Private Function saveFile(ByVal filename As String, ByVal filedaten() As Byte) As Boolean
+        Dim newFile As System.IO.FileStream = Nothing
         Try
             Dim binWriter As System.IO.BinaryWriter
-            Dim newFile As New System.IO.FileStream(filename, System.IO.FileMode.Create, _
+            newFile = New System.IO.FileStream(filename, System.IO.FileMode.Create, _
                     System.IO.FileAccess.Write, System.IO.FileShare.ReadWrite)
 
             binWriter = New System.IO.BinaryWriter(newFile)
@@ -180,6 +181,7 @@ Public Class syncStadt
             binWriter.Close()
             newFile.Close()
         Catch
+            If newFile IsNot Nothing Then newFile.Close()
             Return False
         End Try
         Return True

@@ -186,14 +186,15 @@ namespace pellaDex
             double solarZenith, geomtrzenith, liquidCorrectionElevation;
             double cosazimuth = 0;
 
-            // Offsets beyond plus or minus 12 hours are folded by 12 hours, not 24.
+            // Offsets beyond plus or minus 12 hours are folded by a whole day, which keeps the
+            // time of day.
             if (timezone < -12.0)
             {
-                timezone = timezone + 12.0;
+                timezone = timezone + 24.0;
             }
             if (timezone > 12.0)
             {
-                timezone = timezone - 12.0;
+                timezone = timezone - 24.0;
             }
 
             tempVal = 25.0;
@@ -491,7 +492,7 @@ namespace pellaDex
                 sec1 = (druf % 60);
 
                 SunPosition(year, month, day, hour1, min1, sec1, lat, lon, timezone, algorithm);
-                if (SunHeight <= 0 || druf <= maxsec) break;
+                if (SunHeight <= 0 || druf >= maxsec) break;
             }
             while (true);
 
@@ -507,8 +508,9 @@ namespace pellaDex
                 if (SunHeight >= 0 && druf_alt >= druf) break;
             } while (druf_alt < maxsec);
 
-            // An empty string is returned when no crossing is bracketed within the day.
-            if (druf <= maxsec && druf_alt <= maxsec)
+            // An empty string is returned when the sun stays up all day, or when no crossing is
+            // bracketed within the day.
+            if (druf < maxsec && druf_alt <= maxsec)
             {
                 interval = druf_alt - druf;
                 druf = druf + interval / 2;

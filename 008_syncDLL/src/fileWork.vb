@@ -15,14 +15,16 @@ Public Class fileWork
 
     Public Function saveFile(ByVal filename As String, ByVal filedaten() As Byte) As Boolean
         filename = pfad & filename
+        Dim datei As FileStream = Nothing
         Try
-            Dim datei As New FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
+            datei = New FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
             Dim bw As New BinaryWriter(CType(datei, Stream))
             bw.Write(filedaten)
             bw.Flush()
             bw.Close()
             datei.Close()
         Catch
+            If datei IsNot Nothing Then datei.Close()
             Return False
         End Try
         Return True

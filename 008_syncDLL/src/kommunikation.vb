@@ -90,11 +90,12 @@ Public Class kommunikation
         Try
 
             Dim _HttpWebRequest As HttpWebRequest = WebRequest.Create("http://www.sync-host.example/wettersync/wetter.asmx")
-            Dim _HttpWebResponse As HttpWebResponse = _HttpWebRequest.GetResponse()
-            If _HttpWebResponse.StatusCode = 200 Then
-                Return True
-            End If
-            Return False
+            Using _HttpWebResponse As HttpWebResponse = _HttpWebRequest.GetResponse()
+                If _HttpWebResponse.StatusCode = 200 Then
+                    Return True
+                End If
+                Return False
+            End Using
         Catch ex As Exception
             Return False
         End Try

@@ -139,6 +139,48 @@ Public Class AutoSyncTests
         Assert.Equal(zeilen, LogZeilen())
     End Sub
 
+    ''' <summary>
+    ''' The sun times of stadtcoord.xml's coordinates are the same under a culture whose decimal
+    ''' mark is a dot.
+    ''' </summary>
+    <Fact>
+    Public Sub TheSunTimesDoNotDependOnTheCulture()
+        Dim kultur As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Dim zeiten As New List(Of String)
+        Try
+            For Each name As String In {"de-DE", "en-US"}
+                Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(name)
+                Call New autoSyncFast.sonne().berechneSonneMulti(New ArrayList({"Berlin"}))
+                Dim sonne As New DataSet
+                sonne.ReadXml(Path.Combine(Bin, "sonnendaten.xml"))
+                zeiten.Add(sonne.Tables("Berlin").Rows(0)("sunrise").ToString)
+            Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = kultur
+        End Try
+        Assert.Equal(zeiten(0), zeiten(1))
+    End Sub
+
+    ''' <summary>
+    ''' A country's resort list that cannot be read is read again by the next load.
+    ''' </summary>
+    <Fact>
+    Public Sub AResortListThatFailedToLoadIsReadAgain()
+        syncDLL.secure.comId = dienst.Key
+        Assert.True(New autoSyncFast.syncSnow().getSchneeRegionen())
+        Dim liste As String = Path.Combine(Bin, "ITsnowregion.xml")
+        Dim schnee As New autoSyncFast.syncSnow
+        File.Move(liste, liste & ".weg")
+        Assert.Single(MitDialogen(Sub() schnee.loadSchneeRegionen()))
+        File.Move(liste & ".weg", liste)
+        Dim gebiete As ArrayList = Nothing
+        Assert.Empty(MitDialogen(Sub()
+                                     schnee.loadSchneeRegionen()
+                                     gebiete = schnee.readSchneeRegion("IT")
+                                 End Sub))
+        Assert.NotEmpty(gebiete)
+    End Sub
+
     <Fact>
     Public Sub ACityUnknownToTheServiceStopsTheSyncWithoutWriting()
         WieW3steuerSieHinterlaesst(Nothing, "autosync", 2, "isRun", 0)

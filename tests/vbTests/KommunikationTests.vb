@@ -18,7 +18,10 @@ Public Class KommunikationTests
         Assert.True(k.OnlineLocalDNS)
         Assert.True(k.OnlineNew)
         Assert.True(k.Online)
-        Assert.True(k.OnlineWeb)
+        ' Polled again and again, as a connection check is.
+        For versuch As Integer = 1 To 3
+            Assert.True(k.OnlineWeb)
+        Next
         Assert.True(k.OnlineWebDNS)
         Assert.Equal(File.ReadAllText(Path.Combine(StandIn.Ordner, "data", "version.txt")).Trim(), k.getVersionDatabase)
     End Sub
