@@ -82,6 +82,8 @@ namespace swindowsC
 			}
 			set
 			{
+				// The strip it replaces is no longer drawn.
+				if (bitmap != null && bitmap != value) bitmap.Dispose();
 				bitmap = value;
 			}
 		}

@@ -30,6 +30,7 @@ namespace swindowsC
   				// A missing image is ignored, and the text is then drawn on a plain form.
   				Bitmap background = new Bitmap(pfad + "wr.png");
 			    g.DrawImage(background, 0, 0);
+			    background.Dispose();
   			}
   			catch
   			{

@@ -37,6 +37,7 @@ namespace dwindows
             {
                 Bitmap b = new Bitmap(pfad + Path.Combine("static", "snowd", "back.png"));
                 g.DrawImage(b, 0, 0);
+                b.Dispose();
                 
             }
             catch
@@ -64,16 +65,20 @@ namespace dwindows
             // paint.
             b = new Bitmap(pBase + this.getSnowCondFile(this.wdr.getDaten("snow_cond")) + ".png");
             g.DrawImage(b, iBase+1, 46);
+            b.Dispose();
             
             b = new Bitmap(pBase + this.getRunsCondFile(this.wdr.getDaten("runs_cond")) + ".png");
             g.DrawImage(b, iBase, 80);        
+            b.Dispose();
 
             // Cross-country trail conditions use the same icon mapping as pistes.
             b = new Bitmap(pBase + this.getRunsCondFile(this.wdr.getDaten("loipen_skating_cond")) + ".png");           
             g.DrawImage(b, iBase, 118);
+            b.Dispose();
             
             b = new Bitmap(pBase + this.getRunsCondFile(this.wdr.getDaten("loipen_classic_cond")) + ".png");           
             g.DrawImage(b, iBase, 152);                            
+            b.Dispose();
 
         }
 

@@ -111,12 +111,12 @@ Public Class syncStadt
 
             End Try
             If Not weiter Then
-                ' Each table is named after its city so later code can look it up by name. Two
-                ' selected cities with the same name make Tables.Add throw.
-                dstmp.Tables(0).TableName = downCityDT.Rows(i)("name").ToString
                 label.Text = (i + 1).ToString + "/" + downCityDT.Rows.Count.ToString + " Wetterdaten geladen"
                 label.Update()
                 If dstmp.DataSetName = "ok" Then
+                    ' Each table is named after its city so later code can look it up by name. Two
+                    ' selected cities with the same name make Tables.Add throw.
+                    dstmp.Tables(0).TableName = downCityDT.Rows(i)("name").ToString
                     dt = dstmp.Tables(0)
                     ' A DataTable can belong to only one DataSet. It is detached from dstmp here
                     ' before it is added to cityDatenDS; without this, Tables.Add throws.
@@ -199,9 +199,8 @@ Public Class syncStadt
                         End Try
                         If Not weiter Then
                             IconPfad = pfad & IconPfad
-                            ' The result of saveFile is not used, so ok only reflects rejected
-                            ' paths and failed downloads.
-                            saveFile(IconPfad, b)
+                            ' A rejected path, a failed download or a failed save clears ok.
+                            If Not saveFile(IconPfad, b) Then ok = False
                         End If
 
                     End If
@@ -232,7 +231,7 @@ Public Class syncStadt
                     End Try
                     If Not weiter Then
                         IconPfad = pfad & IconPfad
-                        saveFile(IconPfad, b)
+                        If Not saveFile(IconPfad, b) Then ok = False
                     End If
 
                 End If
@@ -265,7 +264,7 @@ Public Class syncStadt
                         End Try
                         If Not weiter Then
                             IconPfad = pfad & IconPfad
-                            saveFile(IconPfad, b)
+                            If Not saveFile(IconPfad, b) Then ok = False
                         End If
 
                     End If
@@ -302,10 +301,11 @@ Public Class syncStadt
     End Function
 
     Private Function saveFile(ByVal filename As String, ByVal filedaten() As Byte) As Boolean
+        Dim fs As IO.FileStream = Nothing
         Try
             ' FileMode.Create overwrites an existing file. A missing directory or any other error
             ' returns False.
-            Dim fs As New IO.FileStream(filename, IO.FileMode.Create _
+            fs = New IO.FileStream(filename, IO.FileMode.Create _
                    , IO.FileAccess.Write, IO.FileShare.ReadWrite)
             Dim bw As New IO.BinaryWriter(fs)
             bw.Write(filedaten)
@@ -314,6 +314,7 @@ Public Class syncStadt
             bw.Close()
             fs.Close()
         Catch ex As Exception
+            If fs IsNot Nothing Then fs.Close()
             Return False
         End Try
         Return True
@@ -515,8 +516,8 @@ Public Class syncStadt
                 bDelete = False
                 ' ArrayList.Contains compares with Equals, so names must match exactly.
                 If aLStadte.Contains(stadt) Then
-                    ' Deleted rows stay in Rows until AcceptChanges, so Rows.Count does not shrink
-                    ' during this loop. The scan restarts at 0 after each deletion.
+                    ' Rows loaded by ReadXml are in the Added state, so Delete removes them at
+                    ' once and shifts later rows. The scan restarts at 0 after each deletion.
                     ds.Tables(0).Rows(i).Delete()
                     j = j + 1
                     bDelete = True
@@ -552,9 +553,9 @@ Public Class syncStadt
             ds2.ReadXml(pfad & "ddcitys.xml")
 
             For i = 0 To aLStadte.Count - 1
-                ' Remove throws for a name that has no table, which skips the write below, so none
-                ' of the removals are saved.
-                ds2.Tables.Remove(aLStadte(i).ToString)
+                ' A name without a table, such as a city whose download failed, has nothing to
+                ' remove.
+                If ds2.Tables.Contains(aLStadte(i).ToString) Then ds2.Tables.Remove(aLStadte(i).ToString)
             Next
             ds2.AcceptChanges()
             ds2.WriteXml(pfad & "ddcitys.xml")

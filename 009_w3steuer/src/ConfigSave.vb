@@ -119,6 +119,7 @@ Public Class ConfigSave
                 xmlr.Close()
             End If
         Catch
+            If xmlr IsNot Nothing Then xmlr.Close()
             MsgBox("Fehler beim Lesen von StadtXML")
         End Try
         Return teile
@@ -181,6 +182,7 @@ Public Class ConfigSave
                 Return ""
             End If
         Catch
+            If xmlr IsNot Nothing Then xmlr.Close()
             MsgBox("Fehler beim Lesen ConfigXML")
         End Try
         Return wert
@@ -208,6 +210,7 @@ Public Class ConfigSave
                 xmlr.Close()
             End If
         Catch
+            If xmlr IsNot Nothing Then xmlr.Close()
             MsgBox("Fehler beim Lesen ConfigXML")
         End Try
         Return teile

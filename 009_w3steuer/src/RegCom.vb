@@ -147,8 +147,10 @@ Public Class regcom
             End If
 
             ' Must run after "hohe" is written. When today has no lore line, readLosXML takes 20
-            ' off that height again.
+            ' off that height again, so any other count puts back the height it found.
+            Dim vorher As Object = reg.GetValue("hohe")
             If getShowLostage() Then losTag.readLosXML()
+            If (anzahl < 1 OrElse anzahl > 3) AndAlso vorher IsNot Nothing Then reg.SetValue("hohe", vorher)
 
         Catch ex As Exception
             MsgBox("Fehler beim Schreiben Reg: setHohe")

@@ -30,6 +30,7 @@ Public Class ScreenPainter
             Dim backg As Bitmap
             backg = New Bitmap(pfad & Path.Combine("static", "snowd", "back.png"))
             g.DrawImage(backg, 0, 0)
+            backg.Dispose()
         Catch
         End Try
     End Sub
@@ -47,14 +48,18 @@ Public Class ScreenPainter
         ' the snow icon sits at x 121, just left of the snow condition text at x 150.
         iconBild = New Bitmap(pathIcons & helper.getSnowCondFile(wdr.getDaten("snow_cond")) & ".png")
         g.DrawImage(iconBild, start + 1, 46)
+        iconBild.Dispose()
 
         iconBild = New Bitmap(pathIcons & helper.getRunsCondFile(wdr.getDaten("runs_cond")) & ".png")
         g.DrawImage(iconBild, start, 80)
+        iconBild.Dispose()
         iconBild = New Bitmap(pathIcons & helper.getRunsCondFile(wdr.getDaten("loipen_skating_cond")) & ".png")
 
         g.DrawImage(iconBild, start, 118)
+        iconBild.Dispose()
         iconBild = New Bitmap(pathIcons & helper.getRunsCondFile(wdr.getDaten("loipen_classic_cond")) & ".png")
         g.DrawImage(iconBild, start, 152)
+        iconBild.Dispose()
     End Sub
 
     ''' <summary>

@@ -97,7 +97,9 @@ Public Class syncSnow
         'Holt alle Regionen
         Dim target As Boolean = True
         ' Reloads from the server only while newSchneeRegion is set. The flag is cleared even when
-        ' a country fails, and the other countries are still tried.
+        ' a country fails, and the other countries are still tried. When every country has a
+        ' stored list, the lists are then read from the files again, where a failed country keeps
+        ' its earlier one.
         If newSchneeRegion Then
             ' This must exist before the calls below, since each getSchneeRegion adds its table to
             ' it. It replaces anything loaded from disk.
@@ -136,6 +138,7 @@ Public Class syncSnow
                 target = False
             End If
             '----------------------------------------------------------
+            If Not target AndAlso Not noData() Then allSnowRegionDS = Nothing
             newSchneeRegion = False
             label.Text = "Lade Regionen geladen"
             label.Update()
@@ -189,7 +192,8 @@ Public Class syncSnow
 
     ''' <summary>
     ''' Reads the five stored lists once per instance, only while allSnowRegionDS is Nothing. After
-    ''' a server reload nothing is read from disk.
+    ''' a server reload nothing is read from disk, but for one where a country failed while every
+    ''' country had a stored list.
     ''' </summary>
     Function loadSchneeRegionen() As Boolean
         'Wird nur einmal geladen - speichert alle Regionen in allSnowRegionDS
@@ -239,6 +243,8 @@ Public Class syncSnow
                 MsgBox("SchneeRegionen konnten nicht geladen werden", MsgBoxStyle.Critical)
                 loadSchneeRegionen = False
             End Try
+        Else
+            loadSchneeRegionen = target
         End If
     End Function
     '
@@ -528,8 +534,9 @@ Public Class syncSnow
             schneeDS.ReadXmlSchema(pfad & skiland(skilandIndex) & "snowdaten.xsd")
             schneeDS.ReadXml(pfad & skiland(skilandIndex) & "snowdaten.xml")
             For i = 0 To aLSki.Count - 1
-                ' A name without a table throws, which skips the remaining removals and the write.
-                schneeDS.Tables.Remove(aLSki(i).ToString)
+                ' A name without a table, such as a resort whose download failed, has nothing to
+                ' remove.
+                If schneeDS.Tables.Contains(aLSki(i).ToString) Then schneeDS.Tables.Remove(aLSki(i).ToString)
             Next
             schneeDS.AcceptChanges()
             schneeDS.WriteXml(pfad & skiland(skilandIndex) & "snowdaten.xml")
