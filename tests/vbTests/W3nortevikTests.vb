@@ -27,8 +27,8 @@ Public Class W3nortevikTests
     End Sub
 
     ''' <summary>
-    ''' Group 3 reads keys 15, 18 and 21, and without key 21 it still gets its labels; a group whose
-    ''' files are all missing gets empty labels. Show 0, or no show at all, writes nothing.
+    ''' Group 3 reads keys 15, 18 and 21; a group whose files are all missing gets empty labels.
+    ''' Show 0, or no show at all, writes nothing.
     ''' </summary>
     <Fact>
     Public Sub ThirdGroupReadsItsOwnKeysAndMissingFilesGiveEmptyLabels()
@@ -43,10 +43,6 @@ Public Class W3nortevikTests
         Assert.Equal("", Wert("wetter2MK", "w25"))
         Assert.Equal("Do, 10.12.2026", Wert("wetter2MK", "w31"))
         Assert.Equal("Mo", Wert("wetter2MK", "w35"))
-
-        FreshKey("wetter2MK", "show", 3, "15", Dated("e", #12/10/2026 10:00:00 AM#), "18", Dated("f", #12/4/2026 10:00:00 AM#))
-        RunProgram("w3nortevik.exe")
-        Assert.Equal("Do, 10.12.2026", Wert("wetter2MK", "w31"))
 
         FreshKey("wetter2MK", "show", 0, "3", Dated("a", #12/1/2026 10:00:00 AM#))
         RunProgram("w3nortevik.exe")

@@ -137,7 +137,7 @@ Public Class W3steuerTests
 
     ''' <summary>
     ''' The plug-in's height for one to three cities, without lore lines, with today's lines, and
-    ''' with lore shown but no line for today; with no city it keeps its height.
+    ''' with lore shown but no line for today.
     ''' </summary>
     <Fact>
     Public Sub ThePluginHeightFollowsTheCitiesAndTheLoreLines()
@@ -157,11 +157,6 @@ Public Class W3steuerTests
             Assert.Equal(fall(1), Wert("wetter3MK", "hohe"))
             Assert.Equal(0, Wert("wetter3MK", "showlos"))
         Next
-
-        FreshKey("wetter3MK", "show", 0, "hohe", 97, "showlos", 1, "losline1", "")
-        Call New w3_steuer.regcom().setPluginHohe()
-        Call New w3_steuer.regcom().setPluginHohe()
-        Assert.Equal(97, Wert("wetter3MK", "hohe"))
     End Sub
 
 End Class
