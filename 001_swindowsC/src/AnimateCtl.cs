@@ -23,11 +23,11 @@ namespace swindowsC
         public AnimateCtl()
         {
             fTimer = new Timer();
-            fTimer.Tick += new EventHandler(timer1_Tick);
+            fTimer.Tick += new EventHandler(fTimer_Tick);
             
         } 
         
-        private void timer1_Tick(object sender, EventArgs e)
+        private void fTimer_Tick(object sender, EventArgs e)
         {
             DrawFrame();
         }

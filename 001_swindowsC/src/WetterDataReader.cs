@@ -26,7 +26,6 @@ namespace swindowsC
   			if (!openDatenXML(readPos))
       		return false;  
      		
-  			dt = new DataTable();
       		dt = ds.Tables[0];
 
   			return true;
@@ -54,8 +53,7 @@ namespace swindowsC
 			// Only the first row of the first table is read. A column name that is not found gives
 			// -1, and that index throws.
 			int dex = dt.Columns.IndexOf(itemName);		
-  			string wert = dt.Rows[0].ItemArray[dex].ToString();
-      		return wert;  		
+  			return dt.Rows[0].ItemArray[dex].ToString();
   		}
   		
   		public string getStadt ()

@@ -89,8 +89,8 @@ namespace dwindows
         public void ZeichneInfos()
         {
             // schrift schwarz
-            System.Drawing.Font arialFont;
-            SolidBrush whiteBrush = new SolidBrush(Color.Black); 
+            System.Drawing.Font font;
+            SolidBrush blackBrush = new SolidBrush(Color.Black); 
 
             float xpos, xposMitte, ypos;
 
@@ -100,134 +100,134 @@ namespace dwindows
             {                
                 // Skiregion                                
                 xpos = 6; ypos = 2;
-                arialFont = new Font(FontFamily.GenericSerif, 8.5f, FontStyle.Bold);
-                g.DrawString(this.wdr.getSkiRegion(), arialFont, whiteBrush, xpos, ypos);  
+                font = new Font(FontFamily.GenericSerif, 8.5f, FontStyle.Bold);
+                g.DrawString(this.wdr.getSkiRegion(), font, blackBrush, xpos, ypos);  
                  
                 
                 // Update
                 xpos = 33; ypos = 18;
                 // hoehe mitte offen
                 xposMitte = 150;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString(this.wdr.getDaten("update_date_local"), arialFont, whiteBrush, xpos, ypos);                                
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString(this.wdr.getDaten("update_date_local"), font, blackBrush, xpos, ypos);                                
 
                 // offen
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Offen: " + this.wdr.getDaten("lifts_open") + " (" + this.wdr.getDaten("lifts_total") + ")", arialFont, whiteBrush, xposMitte, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Offen: " + this.wdr.getDaten("lifts_open") + " (" + this.wdr.getDaten("lifts_total") + ")", font, blackBrush, xposMitte, ypos);
 
                 // Gletcher
                 ypos = 33;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
                 // Only the exact string "1" prints "ja"; anything else, including an empty value,
                 // prints "nein".
                 if (this.wdr.getDaten("glacier") == "1")
-                    g.DrawString("ja", arialFont, whiteBrush, xposMitte, ypos);
+                    g.DrawString("ja", font, blackBrush, xposMitte, ypos);
                 else
-                    g.DrawString("nein", arialFont, whiteBrush, xposMitte, ypos);
+                    g.DrawString("nein", font, blackBrush, xposMitte, ypos);
                                 
                 // Schnee
                 ypos = 46;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString(this.wdr.getDaten("snow_cond"), arialFont, whiteBrush, xposMitte, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString(this.wdr.getDaten("snow_cond"), font, blackBrush, xposMitte, ypos);
 
                 // Hoehe oben
 
                 ypos = 34;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Berg: "+ this.wdr.getDaten("snowheight_mountain") + "cm", arialFont, whiteBrush, xpos, ypos);                
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Berg: "+ this.wdr.getDaten("snowheight_mountain") + "cm", font, blackBrush, xpos, ypos);                
 
                 ypos = 46;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Tal: " + this.wdr.getDaten("snowheight_valley") + "cm", arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Tal: " + this.wdr.getDaten("snowheight_valley") + "cm", font, blackBrush, xpos, ypos);
                                                      
                 // letztes Schneefall
 
                 ypos = 60;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString(this.wdr.getDaten("snow_lastfall"), arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString(this.wdr.getDaten("snow_lastfall"), font, blackBrush, xpos, ypos);
 
                 // Pisten
 
                 ypos = 80;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Gesamt: " + this.wdr.getDaten("runs_km_total") + "km", arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Gesamt: " + this.wdr.getDaten("runs_km_total") + "km", font, blackBrush, xpos, ypos);
 
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString(this.wdr.getDaten("runs_cond"), arialFont, whiteBrush, xposMitte, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString(this.wdr.getDaten("runs_cond"), font, blackBrush, xposMitte, ypos);
 
                 ypos = 92;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Offen: " + this.wdr.getDaten("runs_km_open") + "km", arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Offen: " + this.wdr.getDaten("runs_km_open") + "km", font, blackBrush, xpos, ypos);
 
                 // Same rule as the glacier field: only "1" prints "ja".
                 ypos = 98;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
                 if (this.wdr.getDaten("runs_valley") == "1")
-                    g.DrawString("ja", arialFont, whiteBrush, xposMitte, ypos);
+                    g.DrawString("ja", font, blackBrush, xposMitte, ypos);
                 else
-                    g.DrawString("nein", arialFont, whiteBrush, xposMitte, ypos);
+                    g.DrawString("nein", font, blackBrush, xposMitte, ypos);
 
                 // loipen skating
 
                 ypos = 118;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Gesamt: " + this.wdr.getDaten("loipen_skating_km_total") + "km", arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Gesamt: " + this.wdr.getDaten("loipen_skating_km_total") + "km", font, blackBrush, xpos, ypos);
 
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString(this.wdr.getDaten("loipen_skating_cond"), arialFont, whiteBrush, xposMitte, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString(this.wdr.getDaten("loipen_skating_cond"), font, blackBrush, xposMitte, ypos);
 
                 ypos = 130;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Offen: " + this.wdr.getDaten("loipen_skating_km_open") + "km", arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Offen: " + this.wdr.getDaten("loipen_skating_km_open") + "km", font, blackBrush, xpos, ypos);
 
 
                 // loipen classic
 
                 ypos = 152;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Gesamt: " + this.wdr.getDaten("loipen_classic_km_total") + "km", arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Gesamt: " + this.wdr.getDaten("loipen_classic_km_total") + "km", font, blackBrush, xpos, ypos);
 
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString(this.wdr.getDaten("loipen_classic_cond"), arialFont, whiteBrush, xposMitte, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString(this.wdr.getDaten("loipen_classic_cond"), font, blackBrush, xposMitte, ypos);
 
                 ypos = 164;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Offen: " + this.wdr.getDaten("loipen_classic_km_open") + "km", arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Offen: " + this.wdr.getDaten("loipen_classic_km_open") + "km", font, blackBrush, xpos, ypos);
 
 
                 // snowpark
 
                 ypos = 185;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
                 // Snow parks go in the left column and boardercross in the right. These counts
                 // carry no unit.
-                g.DrawString("Gesamt: " + this.wdr.getDaten("snowboard_parks_total"), arialFont, whiteBrush, xpos, ypos);
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Gesamt: " + this.wdr.getDaten("snowboard_boardercross_total"), arialFont, whiteBrush, xposMitte, ypos);
+                g.DrawString("Gesamt: " + this.wdr.getDaten("snowboard_parks_total"), font, blackBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Gesamt: " + this.wdr.getDaten("snowboard_boardercross_total"), font, blackBrush, xposMitte, ypos);
 
                 ypos = 197;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Offen: " + this.wdr.getDaten("snowboard_parks_open"), arialFont, whiteBrush, xpos, ypos);
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Offen: " + this.wdr.getDaten("snowboard_boardercross_open"), arialFont, whiteBrush, xposMitte, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Offen: " + this.wdr.getDaten("snowboard_parks_open"), font, blackBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Offen: " + this.wdr.getDaten("snowboard_boardercross_open"), font, blackBrush, xposMitte, ypos);
 
 
                 ypos = 212;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Gesamt: " + this.wdr.getDaten("snowboard_halfpipes_total"), arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Gesamt: " + this.wdr.getDaten("snowboard_halfpipes_total"), font, blackBrush, xpos, ypos);
 
 
                 ypos = 224;
-                arialFont = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
-                g.DrawString("Offen: " + this.wdr.getDaten("snowboard_halfpipes_open"), arialFont, whiteBrush, xpos, ypos);                
+                font = new Font(FontFamily.GenericSerif, 7, FontStyle.Regular);
+                g.DrawString("Offen: " + this.wdr.getDaten("snowboard_halfpipes_open"), font, blackBrush, xpos, ypos);                
 
             }
             catch
             {
                 // Fehlermeldung falls XML misslungen
                 xpos = 10; ypos=2;
-                arialFont = new Font(FontFamily.GenericSerif, 9, FontStyle.Bold);
-                g.DrawString("FEHLER BEIM DARSTELLEN" , arialFont, whiteBrush, xpos, ypos);
+                font = new Font(FontFamily.GenericSerif, 9, FontStyle.Bold);
+                g.DrawString("FEHLER BEIM DARSTELLEN" , font, blackBrush, xpos, ypos);
             }       
                   
         }

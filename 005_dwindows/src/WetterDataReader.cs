@@ -26,8 +26,7 @@ namespace dwindows
             if (!openDatenXML(readPos))
                 return (false);
 
-            dt = new System.Data.DataTable();
-            dt = ds.Tables[0];             
+            dt = ds.Tables[0];
 
             return (true);  
         }
@@ -56,9 +55,7 @@ namespace dwindows
 
             // An unknown column name gives an index of -1, and an empty table has no row 0; both
             // cases throw here.
-            string rValue=((object[])dt.Rows[0].ItemArray)[spaltenNr].ToString();
-                            
-            return (rValue);
+            return dt.Rows[0].ItemArray[spaltenNr].ToString();
         }
 
         public string getSkiRegion()
