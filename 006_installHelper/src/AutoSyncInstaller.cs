@@ -25,8 +25,8 @@ namespace installHelper
 
             if (parameter == "i")
             {
-                SendMessages pp = new SendMessages();
-                pp.sendeBrodcast();
+                SendMessages messages = new SendMessages();
+                messages.sendeBrodcast();
 
             }
             else if (parameter == "u")
@@ -34,7 +34,7 @@ namespace installHelper
 
 
                 // CreateSubKey opens the key if it exists and creates it otherwise.
-                RegistryKey CurrentVersion =
+                RegistryKey reg =
                     Registry.LocalMachine.CreateSubKey(@"Software\Apps\wetter3MK");
 
                 Notify notification = new Notify();
@@ -49,14 +49,14 @@ namespace installHelper
                 notification.RunAppAtEvent(currentPath+"autoSync.exe", NotificationEvent.TimeChange);
                 notification.RunAppAtEvent(currentPath + "autoSync.exe", NotificationEvent.TimeChange);
 
-                CurrentVersion.SetValue("ihelper", 0);
+                reg.SetValue("ihelper", 0);
             }
 
             else if (parameter == "um")
             {
                 Thread.CurrentThread.Priority = ThreadPriority.Highest;
-                SendMessages pp = new SendMessages();
-                pp.sendeBrodcast();
+                SendMessages messages = new SendMessages();
+                messages.sendeBrodcast();
             }
                 
         }
