@@ -46,45 +46,43 @@ namespace pellaDex
             // Shifting by 0.5 before rounding acts as a floor for most inputs: 3.7 gives 3, 3.2
             // gives 3 and -3.7 gives -4. The checked cast throws OverflowException when the result
             // does not fit in an int.
-            int y = checked((int)roundnum(x - 0.5, 0));
-            return y;
+            return checked((int)roundnum(x - 0.5, 0));
         }
 
         private double atan2(double y, double x)
         {
             /* my atan2 function using atan */
-            double pi = 1.57079632679490;
+            double halfPi = 1.57079632679490;
 
             /* special cases */
             if (x == 0.0)
             {
-                // The local named pi holds pi/2, which is the angle for a vertical vector.
-                if (y > 0.0) { return pi; }
-                else if (y < 0.0) { return -pi; }
+                // A vertical vector's angle is pi/2.
+                if (y > 0.0) { return halfPi; }
+                else if (y < 0.0) { return -halfPi; }
                 else
                     return 0.0;
             }
             double w = Math.Atan(y / x);
             if (x > 0.0) { return w; }
-            else if (y >= 0.0) { return w + 3.141592653589793; }
+            else if (y >= 0.0) { return w + Math.PI; }
             else
-                return w - 3.141592653589793;
+                return w - Math.PI;
         }
 
         private double rad(double grad)
         {
-            return (grad * 3.141592653589793 / 180.0);
+            return (grad * Math.PI / 180.0);
         }
 
         private double grad(double rad)
         {
-            return (rad * 180.0 / 3.141592653589793);
+            return (rad * 180.0 / Math.PI);
         }
 
         private double DayOfYear(int year, int month, int day)
         {
-            DateTime ddd = new DateTime(year, month, day);
-            return ddd.DayOfYear;
+            return new DateTime(year, month, day).DayOfYear;
         }
 
         private void SunPositionSUNAE(int year, int month, int day, double hour, double min, double sec, double lat, double lon, int timezone)
@@ -140,7 +138,7 @@ namespace pellaDex
             /* compute hour angle in radians */
             double ha = ra - lmst;
 
-            double zenang, azimuth;
+            double apparentElevation, azimuth;
 
             /* convert latitude to radians */
             double latsun = rad(lat);
@@ -154,7 +152,7 @@ namespace pellaDex
             // Refraction is given in degrees and computed from the unrefracted elevation. It is
             // added to give the apparent height.
             double atmosrefrac = 3.51561 * (0.1594 + 0.0196 * elv + 0.00002 * elv * elv) / (1.0 + 0.505 * elv + 0.0845 * elv * elv);
-            zenang = elv + atmosrefrac;
+            apparentElevation = elv + atmosrefrac;
             // Dividing by the cosine of the elevation gives the sine of the azimuth. This grows
             // without bound near the zenith, so it is clamped below.
             double az = Math.Cos(dec) * Math.Sin(ha) / Math.Cos(rad(elv));
@@ -163,13 +161,13 @@ namespace pellaDex
             azimuth = grad(Math.Asin(az));
             // Asin only covers -90 to 90 degrees. This test picks the other half-plane when the
             // sun is on the far side of the east-west line.
-            if (Math.Sin(rad(zenang)) <= Math.Sin(dec) / Math.Sin(latsun))
+            if (Math.Sin(rad(apparentElevation)) <= Math.Sin(dec) / Math.Sin(latsun))
             {
                 if (azimuth < 0.0) azimuth += 360.0;
                 azimuth = 180.0 - azimuth;
             }
             SunAzimuth = 180.0 - azimuth;
-            SunHeight = zenang;
+            SunHeight = apparentElevation;
         }
 
         private void SunPositionSolPos(int year, int month, int day, double hour, double min, double sec, double lat, double lon, double timezone)
@@ -177,13 +175,10 @@ namespace pellaDex
             double p, q;
 
             double iyear = year;
-            double uthours = hour;
-            double hminutes = min;
-            double hseconds = sec;
 
             double daynum, pressure, tempVal;
             double elapseconds, elapsedays;
-            double solarZenith, geomtrzenith, liquidCorrectionElevation;
+            double solarZenith, geometricElevation, refractionCorrection;
             double cosazimuth = 0;
 
             // Offsets beyond plus or minus 12 hours are folded by a whole day, which keeps the
@@ -211,7 +206,7 @@ namespace pellaDex
             // extended elapseday:  number of days, including fraction, since noon Jan 1, 1949
             // add 2415018.5 to get Julian day; add 2415018.5 + 2400000.5 to get astro Jday
 
-            elapseconds = uthours * 3600 + hminutes * 60 + hseconds;
+            elapseconds = hour * 3600 + min * 60 + sec;
             elapseconds = elapseconds / 3600 - timezone;  // convert from local time zone to greenwich mean time
             double numleapyrs = iyear - 1949;
             double leaps = trunc(numleapyrs / 4.0);           // leap days since noon, Jan 1, 1949
@@ -317,27 +312,27 @@ namespace pellaDex
 
             // correct solar elevation at low sun angles for atmospheric refraction
 
-            geomtrzenith = 90.0 - solarZenith;
+            geometricElevation = 90.0 - solarZenith;
             // Refraction is taken as zero above 85 degrees. The branches below use different fits
             // for high, low and below-horizon elevations, and their results are in arcseconds.
-            if (geomtrzenith > 85.0) { liquidCorrectionElevation = 0.0; }
+            if (geometricElevation > 85.0) { refractionCorrection = 0.0; }
             else
             {
-                q = Math.Tan(rad(geomtrzenith));
-                if (geomtrzenith >= 5.0)
+                q = Math.Tan(rad(geometricElevation));
+                if (geometricElevation >= 5.0)
                 {
-                    liquidCorrectionElevation = 58.1 / q - 0.07 / (q * q * q) + 0.000086 / (q * q * q * q * q);
+                    refractionCorrection = 58.1 / q - 0.07 / (q * q * q) + 0.000086 / (q * q * q * q * q);
                 }
                 else
                 {
-                    if (geomtrzenith >= -0.575)
+                    if (geometricElevation >= -0.575)
                     {
-                        liquidCorrectionElevation = 1735.0 + geomtrzenith *
-                            (-518.2 + geomtrzenith * (103.4 + geomtrzenith * (-12.79 + geomtrzenith * 0.711)));
+                        refractionCorrection = 1735.0 + geometricElevation *
+                            (-518.2 + geometricElevation * (103.4 + geometricElevation * (-12.79 + geometricElevation * 0.711)));
                     }
                     else
                     {
-                        liquidCorrectionElevation = -20.774 / q;
+                        refractionCorrection = -20.774 / q;
                     }
                 }
             }
@@ -345,10 +340,10 @@ namespace pellaDex
             // this gives 283/298, about 0.95.
             p = pressure * 283.0 / (1013.0 * (273 + tempVal));
             // Converts arcseconds to degrees.
-            liquidCorrectionElevation = (liquidCorrectionElevation * p) / 3600;
+            refractionCorrection = (refractionCorrection * p) / 3600;
 
             SunAzimuth = azimuth;
-            SunHeight = geomtrzenith + liquidCorrectionElevation;
+            SunHeight = geometricElevation + refractionCorrection;
 
         }
 
@@ -357,7 +352,7 @@ namespace pellaDex
         {
             double iyear = year;
             double theta_0;
-            double digterm, sunlong, solarZenith, azimuth;
+            double hourAngle, sinElevation, elevation, azimuth;
             double declination;
 
             double number_daynum = 365;
@@ -389,20 +384,20 @@ namespace pellaDex
 
             // Adds the equation of time, computed in minutes, to get true solar time. The hour
             // angle is 15 degrees per hour from solar noon.
-            double newt1 = Td + E / 60;
-            digterm = (12.0 - newt1) * 15.0;
+            double solarTime = Td + E / 60;
+            hourAngle = (12.0 - solarTime) * 15.0;
 
-            sunlong = Math.Cos(rad(digterm)) * Math.Cos(rad(lat))
+            sinElevation = Math.Cos(rad(hourAngle)) * Math.Cos(rad(lat))
                                      * Math.Cos(rad(declination)) +
                    Math.Sin(rad(lat)) * Math.Sin(rad(declination));
 
-            if (sunlong > 1.0) sunlong = 1.0;
-            if (sunlong < -1.0) sunlong = -1.0;
+            if (sinElevation > 1.0) sinElevation = 1.0;
+            if (sinElevation < -1.0) sinElevation = -1.0;
 
-            solarZenith = grad(Math.Asin(sunlong));
+            elevation = grad(Math.Asin(sinElevation));
 
-            double dez = (Math.Sin(rad(solarZenith)) * Math.Sin(rad(lat)) -
-                              Math.Sin(rad(declination))) / (Math.Cos(rad(solarZenith)) * Math.Cos(rad(lat)));
+            double dez = (Math.Sin(rad(elevation)) * Math.Sin(rad(lat)) -
+                              Math.Sin(rad(declination))) / (Math.Cos(rad(elevation)) * Math.Cos(rad(lat)));
             if (dez > 1.0) dez = 1.0;
             if (dez < -1.0) dez = -1.0;
 
@@ -411,7 +406,7 @@ namespace pellaDex
 
             // Before solar noon the azimuth lies east of south (180 minus the angle), after it
             // west (180 plus the angle).
-            if (newt1 > 12.0 || newt1 < 0.0)
+            if (solarTime > 12.0 || solarTime < 0.0)
             {
                 azimuth = 180 + azimuth;
             }
@@ -421,7 +416,7 @@ namespace pellaDex
             }
             // Results are rounded to 3 decimals, unlike the other two methods.
             SunAzimuth = Math.Round(azimuth * 1000.0) / 1000.0;
-            SunHeight = Math.Round(solarZenith * 1000.0) / 1000.0;
+            SunHeight = Math.Round(elevation * 1000.0) / 1000.0;
         }
 
         /// <summary>
@@ -449,7 +444,7 @@ namespace pellaDex
         /// </summary>
         private string TimeToStr(double hour, double min, double sec)
         {
-            string hhh = "";
+            string text = "";
             if (sec > 59)
             {
                 min = min + 1;
@@ -463,14 +458,14 @@ namespace pellaDex
             // Wraps only hours above 24, so exactly 24 is kept.
             if (hour > 24) hour -= 24;
 
-            if (hour < 10) hhh = "0";
-            hhh = hhh + hour + ":";
-            if (min < 10) hhh = hhh + "0";
-            hhh = hhh + min + ":";
-            if (Math.Round(sec) < 10) hhh += "0";
-            hhh = hhh + Math.Round(sec);
+            if (hour < 10) text = "0";
+            text = text + hour + ":";
+            if (min < 10) text = text + "0";
+            text = text + min + ":";
+            if (Math.Round(sec) < 10) text += "0";
+            text = text + Math.Round(sec);
 
-            return hhh;
+            return text;
         }
 
         public string SunRise(int year, int month, int day, double lat, double lon, int timezone, int algorithm)
