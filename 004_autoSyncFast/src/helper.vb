@@ -9,7 +9,6 @@ Public Class helper
     ''' throws here, so the caller must catch it.
     ''' </summary>
     Public Function getAnzeigeDate(ByVal datum As String, Optional ByVal voll As Int32 = 0) As String
-        Dim tagzahl As Int32
         Dim arr() As String
         ' 03.06.2004 08:43 Uhr 
         'Tag/Monat/jahr
@@ -19,8 +18,7 @@ Public Class helper
         Dim monat As Int32 = Integer.Parse(arr(1))
         Dim tag As Int32 = Integer.Parse(arr(0))
 
-        Dim di As DateTime = New DateTime(jahr, monat, tag)
-        Dim tg As DateTime = di
+        Dim tg As DateTime = New DateTime(jahr, monat, tag)
         Dim tgstamp As String
         ' tgstamp  = Wochentag, Datum
         If voll = 1 Then
@@ -41,7 +39,6 @@ Public Class helper
     Public Sub makeCleanIconCache(ByVal sdir As String)
         ' Es wird im icon Cache Ordner gelöscht!!
         Dim sDirs() As String = System.IO.Directory.GetDirectories(sdir)
-        Dim di As DirectoryInfo
         Dim jetztzeit As DateTime = Date.Now
         Dim maxlaufzeit As Int32 = 5
         Dim file As FileInfo

@@ -20,7 +20,6 @@ Partial Public Class helper
             Dim monat As Int32 = Integer.Parse(arr(1))
             Dim tag As Int32 = Integer.Parse(arr(2))
             Dim di As DateTime = New DateTime(jahr, monat, tag)
-            Dim tg As DateTime = di
             ' Day and month are not zero-padded, and the year keeps its last two digits. The
             ' DateTime constructor rejects a date such as 2005-02-30, which gives "k.A.".
             datum = tag.ToString & "." & monat.ToString & "." & jahr.ToString.Substring(2, 2)

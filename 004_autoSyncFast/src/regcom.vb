@@ -136,10 +136,8 @@ Public Class regcom
     ''' stay.
     ''' </summary>
     Public Sub setSchneeReg(ByVal region As String, ByVal pos As Integer, ByVal ssn As syncSnow)
-        Dim sdt As New DataTable
+        Dim sdt As DataTable
         Dim wert As String
-        Dim aktpos As Integer
-        aktpos = pos
         Try
             pos = pos + 1
             sdt = ssn.getSchneeDaten(region)
@@ -223,13 +221,13 @@ Public Class regcom
                         ' the other days get the weekday alone.
                         wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(0).Item("Datum").ToString, 1)
                         reg.SetValue("w11", wert)
-                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(1).Item("Datum".ToString))
+                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(1).Item("Datum"))
                         reg.SetValue("w12", wert)
-                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(2).Item("Datum".ToString))
+                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(2).Item("Datum"))
                         reg.SetValue("w13", wert)
-                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(3).Item("Datum".ToString))
+                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(3).Item("Datum"))
                         reg.SetValue("w14", wert)
-                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(4).Item("Datum".ToString))
+                        wert = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(4).Item("Datum"))
                         reg.SetValue("w15", wert)
                     End If
                     'setze die icons

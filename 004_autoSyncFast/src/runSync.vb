@@ -22,8 +22,7 @@ Public Class runSync
         Dim JetztZeit = Date.Now
         Dim ergebnisZeit As Integer = 0
         While ergebnisZeit <= ende
-            Dim n3 = Date.Now.Subtract(JetztZeit)
-            ergebnisZeit = n3.TotalSeconds
+            ergebnisZeit = Date.Now.Subtract(JetztZeit).TotalSeconds
         End While
         Threading.Thread.CurrentThread.Priority = Threading.ThreadPriority.BelowNormal
 
@@ -66,7 +65,7 @@ Public Class runSync
     End Function
     Private Function testeSyncTyp() As Boolean
         Dim nu = Date.Now
-        Dim daynow As Integer
+        Dim letzterSyncTag As Integer
         Dim tempDay As Integer
         Dim einstellung As Integer = regcom.getAutoSyncEinstellung
 
@@ -106,24 +105,24 @@ Public Class runSync
                 Case 2
                     ' Holds the day of month of the last successful run, written by
                     ' setNormalStatus(1), so this allows one run per day.
-                    daynow = regcom.getSyncAnzahl
-                    If daynow = nu.Day Then
+                    letzterSyncTag = regcom.getSyncAnzahl
+                    If letzterSyncTag = nu.Day Then
                         Return False
                     Else
                         Return True
                     End If
                 Case 3
-                    daynow = regcom.getSyncAnzahl
+                    letzterSyncTag = regcom.getSyncAnzahl
                     ' SyncAnzahl1 counts today's successful runs and is reset when the day
                     ' changes. That allows one run up to 12 o'clock and runs from 16 o'clock until
                     ' the count reaches 2.
-                    If daynow <> nu.Day Then
+                    If letzterSyncTag <> nu.Day Then
                         regcom.setSyncAnzahl1(0)
                     End If
-                    Dim hour As Integer = regcom.getSyncAnzahl1
-                    If nu.Hour <= 12 And hour = 0 Then
+                    Dim syncsHeute As Integer = regcom.getSyncAnzahl1
+                    If nu.Hour <= 12 And syncsHeute = 0 Then
                         Return True
-                    ElseIf nu.Hour >= 16 And Not hour = 2 Then
+                    ElseIf nu.Hour >= 16 And Not syncsHeute = 2 Then
                         Return True
                     Else
                         Return False
@@ -243,7 +242,7 @@ Public Class runSync
     Private Sub setLog()
         Dim k As New syncDLL.kommunikation
         Try
-            k.setLogEintrag(user, "AutoSync Typ " & regcom.getAutoSyncEinstellung.ToString, "2.5 Beta 1")
+            k.setLogEintrag(user, "AutoSync Typ " & regcom.getAutoSyncEinstellung.ToString, VERSION)
         Catch ex As Exception
 
         End Try

@@ -1,5 +1,4 @@
 Imports syncDLL
-Imports System.IO.StreamReader
 Imports System.IO
 Imports System.Reflection
 Imports pellaDex
@@ -18,7 +17,7 @@ Public Class syncSnow
     ''' i and j are shared loop counters. Several methods assign them, so no value survives a
     ''' call to another method of this class.
     ''' </summary>
-    Private i As Integer = j = 0
+    Private i As Integer
     Private j As Integer
     Public Sub New()
         ' The trailing backslash lets file names be appended directly, for example pfad & "DE"
@@ -29,36 +28,34 @@ Public Class syncSnow
         Dim snoData As New DataTable
         loadSchneeRegionen()
 
-        Dim region As String
-        Dim country_code As String
-        Dim Dummy_region As String
-        Dim Dummy_country_code As String
-        Dim Ort As String = helper.getSchneeNameOrt(name)
-        Dim snowRegion As String = helper.getSchneeNameRegion(name)
-        region = ""
+        Dim land As String
+        Dim ort As String
+        Dim regionSnow As String
+        Dim nameOrt As String = helper.getSchneeNameOrt(name)
+        Dim nameRegion As String = helper.getSchneeNameRegion(name)
+        land = ""
         For i = 0 To allSnowRegionDS.Tables.Count - 1
             For j = 0 To allSnowRegionDS.Tables(i).Rows.Count - 1
-                Dummy_region = allSnowRegionDS.Tables(i).Rows(j).Item("name")
-                Dummy_country_code = allSnowRegionDS.Tables(i).Rows(j).Item("name_snow")
-                If Dummy_region = Ort And Dummy_country_code = snowRegion Then
+                ort = allSnowRegionDS.Tables(i).Rows(j).Item("name")
+                regionSnow = allSnowRegionDS.Tables(i).Rows(j).Item("name_snow")
+                If ort = nameOrt And regionSnow = nameRegion Then
                     ' country_code becomes the file prefix. For example, "AT" reads
                     ' ATsnowdaten.xml.
-                    region = allSnowRegionDS.Tables(i).Rows(j).Item("country_code")
+                    land = allSnowRegionDS.Tables(i).Rows(j).Item("country_code")
                     Exit For
                 End If
             Next
             ' The Exit For above only leaves the inner loop, and this ends the outer one.
-            If region <> "" Then Exit For
+            If land <> "" Then Exit For
         Next
-        If region <> "" Then
-            snoData = readSchneeDatenRegion(region, name)
+        If land <> "" Then
+            snoData = readSchneeDatenRegion(land, name)
             Return snoData
         End If
         ' With no matching region, an empty table comes back.
         Return snoData
     End Function
     Public Function readSchneeDatenRegion(ByVal land As String, ByVal region As String) As DataTable
-        Dim epath As String
         Dim ds As New DataSet
         Dim dt As New DataTable
         Try
@@ -171,17 +168,10 @@ Public Class syncSnow
     Public Function getSchneeDaten() As Boolean
         Dim schneeDaten As New DataSet
 
-        Dim snoData As New DataTable
+        Dim snoData As DataTable
         Dim result As Boolean = True
 
-        Dim nichtok As Boolean
         Dim ufi As String
-        Dim ex3 As Exception
-        Dim ex4 As Exception
-        Dim ex5 As Exception
-        Dim zeit As DateTime = DateTime.Now()
-        Dim erg As String
-        Dim nix As Boolean
         Dim err As Boolean = False
         result = True
         ' Precondition: saveSchneeRegionSync must have filled downSchneeRegionDS first.
@@ -191,11 +181,10 @@ Public Class syncSnow
             err = False
             ufi = downSchneeRegionDT.Rows(i).Item("ufi").ToString
             Try
-                schneeDaten = New DataSet
                 ' A failed call skips only this region and sets the result to False. A reply
                 ' not named "ok" aborts the whole run below without writing anything.
                 schneeDaten = sy.getSchneeDaten(secure.comId, ufi)
-            Catch ex3
+            Catch ex As Exception
                 helper.warten(1)
                 helper.warten(1)
                 result = False
@@ -223,7 +212,7 @@ Public Class syncSnow
             ' or failed in this run, drop out of it.
             schneeDatenDS.WriteXml(pfad & gdata.skiland(gdata.skilandIndex) & "snowdaten.xml")
             schneeDatenDS.WriteXmlSchema(pfad & gdata.skiland(gdata.skilandIndex) & "snowdaten.xsd")
-        Catch ex5
+        Catch ex As Exception
             MsgBox("Fehler beim schreiben der Wetterdaten", MsgBoxStyle.Information)
             Return False
         End Try
@@ -406,15 +395,13 @@ Public Class syncSnow
     End Sub
     Public Sub FastDetailViewWriter(ByVal aL As ArrayList)
         Dim ds As DataSet
-        Dim snowPfad As String = pfad & "static\snowd\"
         Dim s As String
-        ' Local counters on purpose: getSchneeDaten(name) runs the shared fields i and j,
-        ' which would otherwise reset this loop on every pass.
+        ' A local counter on purpose: getSchneeDaten(name) runs the shared field i, which
+        ' would otherwise reset this loop on every pass.
         Dim i As Integer
-        Dim j As Integer
         Try
             For i = 0 To aL.Count - 1
-                Dim snoData As New DataTable
+                Dim snoData As DataTable
                 ds = New DataSet
                 snoData = getSchneeDaten(aL(i).ToString)
                 ' Only the first row is used, since each region is expected to carry one row.

@@ -19,7 +19,7 @@ Public Class syncStadt
     ''' </summary>
     Private pfad As String = System.IO.Path.GetDirectoryName([Assembly].GetExecutingAssembly.Location)
     Private sy As New Sync.Service1
-    Private i As Int32 = j = 0
+    Private i As Int32
     Private j As Int32
 
     Public Sub New()
@@ -50,10 +50,7 @@ Public Class syncStadt
     ''' written. An empty download list writes an empty ddcitys.xml and returns True.
     ''' </summary>
     Public Function getCityDaten() As Boolean
-        Dim d As New DateTime
-        d = DateTime.Now
         cityDatenDS = New DataSet()
-        Dim sDate As String = d.Year.ToString + "-" + d.Month.ToString + "-" + d.Day.ToString
         For i = 0 To downCityDT.Rows.Count - 1
             Dim id As String = downCityDT.Rows(i)("id").ToString
             Dim ds As Data.DataSet
@@ -251,7 +248,7 @@ Public Class syncStadt
         Dim dsTest As Data.DataSet
         Dim dsSonnendaten As New Data.DataSet
         Dim dt As New Data.DataTable
-        Dim dc As New Data.DataColumn
+        Dim dc As Data.DataColumn
 
         If Not helper.fileExist(pfad + "ddcitys.xs") Then
             MsgBox("Fehler bei Detailberechnung(1): Datei ddcitys.xs fehlt")
@@ -279,7 +276,6 @@ Public Class syncStadt
         Try
 
             For i = 0 To ds.Tables(0).Columns.Count - 1
-                dc = New Data.DataColumn
                 dc = ds.Tables(0).Columns(i)
                 dt.Columns.Add(dc.ColumnName)
             Next
