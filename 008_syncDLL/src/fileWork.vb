@@ -18,7 +18,7 @@ Public Class fileWork
         Dim datei As FileStream = Nothing
         Try
             datei = New FileStream(filename, FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
-            Dim bw As New BinaryWriter(CType(datei, Stream))
+            Dim bw As New BinaryWriter(datei)
             bw.Write(filedaten)
             bw.Flush()
             bw.Close()

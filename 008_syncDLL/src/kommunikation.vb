@@ -67,7 +67,7 @@ Public Class kommunikation
     End Function
 
     Public Function OnlineLocalDNS() As Boolean
-        Dim hostinfo As New System.Net.IPHostEntry
+        Dim hostinfo As System.Net.IPHostEntry
         Dim host As String = "127.0.0.1"
         Try
             hostinfo = System.Net.Dns.GetHostByName(getPdaName)
