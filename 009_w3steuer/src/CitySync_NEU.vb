@@ -1,11 +1,5 @@
-Imports sunlib.globals
 Imports System.Math
-Imports sunlib.Rechnung
-Imports sunlib.emp
-Imports sunlib.SunDayDetail
-Imports sunlib.nl
 Imports System.IO
-Imports helper
 Imports syncDLL
 
 
@@ -38,7 +32,6 @@ Public Class syncStadt
         ' pfad ends with "\" so file names can be appended directly.
         pfad = pfad & "\"
         sy = New Sync.Service1
-        i = j = 0
     End Sub
     Public Function getPfad()
         Return pfad
@@ -79,22 +72,19 @@ Public Class syncStadt
     Public Function getCityDaten(ByRef label As Label) As Boolean
         Dim dstmp As DataSet
         Dim ok As Boolean
-        Dim d As DateTime = DateTime.Now
-        Dim todayDate As String
-        Dim ort As String
+        Dim id As String
         Dim dt As DataTable
         Dim weiter As Boolean = False
 
         ok = True
-        todayDate = d.Year.ToString + "-" + d.Month.ToString + "-" + d.Day.ToString
         cityDatenDS = New DataSet
         ' downCityDT must be filled by saveCities first. A city whose download throws is skipped
         ' and clears ok. A reply not named "ok" aborts without writing ddcitys.xml.
         For i = 0 To downCityDT.Rows.Count - 1
             weiter = False
-            ort = downCityDT.Rows(i)("id").ToString
+            id = downCityDT.Rows(i)("id").ToString
             Try
-                dstmp = sy.getWetterdaten(secure.comId, CInt(ort), "")
+                dstmp = sy.getWetterdaten(secure.comId, CInt(id), "")
             Catch ex As Exception
                 label.Text = (i + 1).ToString + "/" + downCityDT.Rows.Count.ToString + " Fehler bei Übertragung"
                 label.Update()
@@ -575,7 +565,7 @@ Public Class syncStadt
         Dim ds2 As New DataSet
         Dim ds As New DataSet
         Dim tmpDT As New DataTable
-        Dim cityDC As New DataColumn
+        Dim cityDC As DataColumn
         Dim ort As String
 
         If Not fileExist(pfad & "ddcitys.xs") Then
@@ -605,7 +595,6 @@ Public Class syncStadt
             ' Columns are copied by name from the first table, so every city table is assumed to
             ' share its layout. The copied columns are all String.
             For i = 0 To ds.Tables(0).Columns.Count - 1
-                cityDC = New DataColumn
                 cityDC = ds.Tables(0).Columns(i)
                 tmpDT.Columns.Add(cityDC.ColumnName)
             Next
@@ -613,7 +602,7 @@ Public Class syncStadt
             tmpDT.Columns.Add("sunset")
 
             For i = 0 To al.Count - 1
-                ort = CStr(al(i).ToString)
+                ort = al(i).ToString
 
                 For j = 0 To ds.Tables(ort).Rows.Count - 1
                     tmpDT.ImportRow(ds.Tables(ort).Rows(j))

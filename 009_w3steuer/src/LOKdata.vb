@@ -24,8 +24,7 @@ Public Class stadt
 
         ' datumVal is in ticks; 0 means no file date was found, and then an empty label is
         ' returned.
-        Dim dateTimeTmp As New DateTime(datumVal)
-        Dim dateTimeH As DateTime = dateTimeTmp
+        Dim dateTimeH As New DateTime(datumVal)
         Dim str As String = ""
         If datumVal > 0 Then
             str = getWochentag(dateTimeH.DayOfWeek)
@@ -35,8 +34,7 @@ Public Class stadt
     End Function
 
     Public Function getVorschauDatum(ByVal tagePlus As Integer) As String
-        Dim dateTimeTmp As New DateTime(datumVal)
-        Dim dateTimeH As DateTime = dateTimeTmp
+        Dim dateTimeH As New DateTime(datumVal)
         Dim str As String = ""
         If datumVal > 0 Then
             ' Example: a Friday date with tagePlus 2 gives "So".
@@ -118,14 +116,14 @@ Public Class stadtWork
 
     Public Sub deleteStadt(ByVal name As String, ByVal ci As stadt())
 
-        Dim zz, iz As Integer
+        Dim zz As Integer
 
         'Trim entfernt alle leadings an den Enden des übergebenen Strings
         Dim suchbegriff() As String = name.Split(" ")
         'nur der erste Teil des Strings wird verwendet
         Dim suchName As String = Trim(suchbegriff(0))
 
-        Dim teiStr, stadtdateiPfadName As String
+        Dim stadtdateiPfadName As String
 
         ' The bound is inclusive because anzahl is the last index.
         For zz = 0 To stadt.anzahl
@@ -292,7 +290,6 @@ Public Class sucher
 
         Dim key As Boolean = True
         Dim i, c, g As Integer
-        Dim interesseTrifft As Boolean
         Dim istIndex As Integer = -1
 
         i = 0

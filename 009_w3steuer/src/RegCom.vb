@@ -228,8 +228,6 @@ Public Class regcom
         Dim h As New helper
         Dim i As Integer
 
-        Dim x As Integer = pos
-
         Try
             For i = 0 To syncStadt.cityDatenDS.Tables.Count - 1
                 If stadt = syncStadt.cityDatenDS.Tables(i).TableName Then
@@ -237,13 +235,13 @@ Public Class regcom
                     reg.SetValue("s" & pos.ToString, "Wetter in " & syncStadt.cityDatenDS.Tables(i).TableName)
                     temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(0).Item("Datum").ToString, 1)
                     reg.SetValue("w" & pos.ToString & "1", temp)
-                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(1).Item("Datum".ToString), 0)
+                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(1).Item("Datum"), 0)
                     reg.SetValue("w" & pos.ToString & "2", temp)
-                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(2).Item("Datum".ToString), 0)
+                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(2).Item("Datum"), 0)
                     reg.SetValue("w" & pos.ToString & "3", temp)
-                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(3).Item("Datum".ToString), 0)
+                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(3).Item("Datum"), 0)
                     reg.SetValue("w" & pos.ToString & "4", temp)
-                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(4).Item("Datum".ToString), 0)
+                    temp = h.getAnzeigeDate(syncStadt.cityDatenDS.Tables(i).Rows(4).Item("Datum"), 0)
                     reg.SetValue("w" & pos.ToString & "5", temp)
                     'Start Icon setzen
                     If pos = 2 Then pos = 8

@@ -6,7 +6,6 @@ Public Class WetterDataReader
     Private dt As DataTable
 
     Public Sub New(ByVal udt As DataTable)
-        dt = New DataTable
         dt = udt
     End Sub
 

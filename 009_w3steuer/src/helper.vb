@@ -8,8 +8,7 @@ Public Class helper
         Dim d As DateTime
         Dim tag, monat, jahr As Integer
         Dim wline As String
-        Dim t As String = datum
-        Dim temp() As String = t.Split(" ")
+        Dim temp() As String = datum.Split(" ")
         Dim temp1() As String = temp(0).Split(".")
         jahr = Integer.Parse(temp1(2))
         monat = Integer.Parse(temp1(1))
@@ -17,10 +16,10 @@ Public Class helper
 
         d = New DateTime(jahr, monat, tag)
         If voll = 1 Then
-            wline = getWochentag(CType(d.DayOfWeek, Integer))
+            wline = getWochentag(d.DayOfWeek)
             wline &= ", " & d.ToShortDateString
         Else
-            wline = getWochentag(CType(d.DayOfWeek, Integer))
+            wline = getWochentag(d.DayOfWeek)
         End If
 
         Return wline
@@ -44,14 +43,13 @@ Public Class helper
                 Try
                     For Each s In files
                         Dim f As New System.IO.FileInfo(s)
-                        Dim tag, zeit_d As DateTime
+                        Dim tag As DateTime
                         Dim zeit, now As Long
                         ' A file goes once last write plus five days is not after now. So a file
                         ' written exactly five days ago is already deleted.
                         tag = f.LastWriteTime.AddDays(anzahl)
                         zeit = tag.Ticks
-                        zeit_d = d
-                        now = zeit_d.Ticks
+                        now = d.Ticks
                         If zeit <= now Then f.Delete()
                     Next s
                 Catch

@@ -30,7 +30,6 @@ Public Class syncSnow
         ' The trailing backslash lets file names be appended directly.
         pfad = pfad & "\"
         sy = New Sync.Service1
-        i = j = 0
     End Sub
 
     Function getSchneeDaten(ByVal name As String) As DataTable
@@ -39,34 +38,32 @@ Public Class syncSnow
 
         loadSchneeRegionen()
 
-        Dim region As String
+        Dim land As String
         Dim ort As String
         Dim regionSnow As String
-        Dim endeZ As Integer
-        Dim gefunden As Boolean
 
         Dim nameOrt As String = helper.getSchneeNameOrt(name)
         Dim nameRegion As String = helper.getSchneeNameRegion(name)
 
-        region = ""
+        land = ""
         ' The first resort whose place and region both match decides the country. Exit For leaves
-        ' only the inner loop, so the outer loop stops once region is set.
+        ' only the inner loop, so the outer loop stops once land is set.
         For i = 0 To allSnowRegionDS.Tables.Count - 1
             For j = 0 To allSnowRegionDS.Tables(i).Rows.Count - 1
                 ort = allSnowRegionDS.Tables(i).Rows(j).Item("name")
                 regionSnow = allSnowRegionDS.Tables(i).Rows(j).Item("name_snow")
                 If ort = nameOrt And regionSnow = nameRegion Then
-                    region = allSnowRegionDS.Tables(i).Rows(j).Item("country_code")
+                    land = allSnowRegionDS.Tables(i).Rows(j).Item("country_code")
                     Exit For
                 End If
             Next
-            If region <> "" Then Exit For
+            If land <> "" Then Exit For
         Next
         ' If nothing matches, an empty table is returned.
-        If region <> "" Then
+        If land <> "" Then
             ' The full name is used as the table name in the country's snow data file, so it must
             ' have the form "name (name_snow)" written by the download.
-            target = readSchneeDatenRegion(region, name)
+            target = readSchneeDatenRegion(land, name)
         End If
         Return target
     End Function
@@ -159,10 +156,9 @@ Public Class syncSnow
             Return False
             Exit Function
         End If
-        Dim ex As Exception
         Try
             schneeRegionDS = sy.getSchneeRegionen(secure.comId, land)
-        Catch ex
+        Catch ex As Exception
             MsgBox("Schneeregionen " & land & " nicht geladen ", MsgBoxStyle.Information)
             Return False
             Exit Function
@@ -273,7 +269,6 @@ Public Class syncSnow
                 label.Text = (i + 1).ToString & "/" & downSchneeRegionDT.Rows.Count.ToString & " " & "Lade " & downSchneeRegionDT.Rows(i).Item("name").ToString
                 label.Update()
                 'Daten holen
-                schneeDaten = New DataSet
                 schneeDaten = sy.getSchneeDaten(secure.comId, ufi)
             Catch ex As Exception
                 label.Text = "Fehler bei Übertragung!"
@@ -554,12 +549,10 @@ Public Class syncSnow
         ' written to fdv1\<n>.xml. For example, the third entry becomes 3.xml with DataSetName
         ' "2".
         Dim tmpTDT As DataTable
-        Dim fdvPfad As String = pfad & "static\snowd\"
         Dim wert As String
         Try
             ' An error stops the remaining entries, and files already written stay.
             For i As Integer = 0 To aL.Count - 1
-                tmpTDT = New DataTable
                 tmpTDS = New DataSet
                 'Daten holen
                 tmpTDT = getSchneeDaten(aL(i).ToString)
