@@ -92,10 +92,10 @@ NoMoreRead:
 
     Sub writeLosToReg(line1 As String, line2 As String)
         Dim out As Integer
-        Dim terminposition As String
+        Dim vorherigeZeile1 As String
 
         Try
-            terminposition = reg.GetValue("losline1").ToString.Trim
+            vorherigeZeile1 = reg.GetValue("losline1").ToString.Trim
             ' An empty line stays empty so the checks below see it as absent.
             If line1 <> "" Then
                 line1 = getDatum() & ": " & line1
@@ -104,24 +104,23 @@ NoMoreRead:
             reg.SetValue("losline1", line1)
             reg.SetValue("losline2", line2)
 
-            ' terminposition holds the previous first line, read before it is overwritten.
-            ' Height changes only when the lines appear or vanish, so repeated runs add or
-            ' remove 22 just once.
-            If terminposition = "" And line1 <> "" Then
+            ' The previous first line is read before it is overwritten. Height changes only
+            ' when the lines appear or vanish, so repeated runs add or remove 22 just once.
+            If vorherigeZeile1 = "" And line1 <> "" Then
                 out = Integer.Parse(reg.GetValue("hohe").ToString())
                 out += 22
                 reg.SetValue("hohe", out)
                 out = 1
                 reg.SetValue("showlos", out)
             End If
-            If terminposition <> "" And line1 = "" Then
+            If vorherigeZeile1 <> "" And line1 = "" Then
                 out = Integer.Parse(reg.GetValue("hohe").ToString())
                 out -= 22
                 reg.SetValue("hohe", out)
                 out = 0
                 reg.SetValue("showlos", out)
             End If
-            If terminposition = "" And line1 = "" Then
+            If vorherigeZeile1 = "" And line1 = "" Then
                 out = 0
                 reg.SetValue("showlos", out)
             End If
@@ -129,7 +128,7 @@ NoMoreRead:
         End Try
 
         out = 0
-        terminposition = Nothing
+        vorherigeZeile1 = Nothing
     End Sub
 
     Function testFile(file As String) As Boolean
